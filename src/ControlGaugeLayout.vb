@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Desktop.Players
 
 ''' <summary>
-''' Hosts one or two ControlGauge instances in TLP_Gauges; every gauge is given the same model
+''' Hosts one to four ControlGauge instances in TLP_Gauges; every gauge is given the same model
 ''' player passed in here.
 ''' </summary>
 Public Class ControlGaugeLayout
@@ -45,9 +45,25 @@ Public Class ControlGaugeLayout
                 TLP_Gauges.Controls.Add(cg1, 0, 0)
                 TLP_Gauges.Controls.Add(cg2, 1, 0)
             Case GaugeLayoutOption.three
-
+                ' Three columns of equal width in one row.
+                TLP_Gauges.ColumnCount = 3
+                TLP_Gauges.RowCount = 1
+                TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
+                For column As Integer = 0 To 2
+                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100 / 3))
+                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), column, 0)
+                Next
             Case GaugeLayoutOption.twoXtwo
-
+                ' Two rows of two gauges, each cell a quarter of the table.
+                TLP_Gauges.ColumnCount = 2
+                TLP_Gauges.RowCount = 2
+                For index As Integer = 0 To 1
+                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50))
+                    TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 50))
+                Next
+                For index As Integer = 0 To 3
+                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), index Mod 2, index \ 2)
+                Next
             Case Else
         End Select
         TLP_Gauges.ResumeLayout(False)

@@ -34,16 +34,16 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' All classifications and identities are resolved once, at construction, from the model
         ' passed in.
         _storeyClassification = _dataModel.Cube.Classifications(Developer.Core.Libraries.IFC4.Classifications.GetInheritanceHierarchyKey("IsIFC4$IfcBuildingStorey"))
-        _classification = Classifications.GetClassificationIdentity(LookupString(13742), _dataModel)
-        _layerClassification = Classifications.GetClassificationIdentity(LookupString(13766), _dataModel)
-        _fallbackClassification = Classifications.GetClassificationIdentity(LookupString(13792), _dataModel)
-        _semanticIdentity = _dataModel.Cube.Identities(LookupString(13818))
-        _spaceIdentity = _dataModel.Cube.Identities(LookupString(13866))
-        _columnIdentity = _dataModel.Cube.Identities(LookupString(13894))
-        _slabIdentity = _dataModel.Cube.Identities(LookupString(13924))
-        _beamIdentity = _dataModel.Cube.Identities(LookupString(13956))
-        _levelIdentity = _dataModel.Cube.Identities(LookupString(13984))
-        _heightIdentity = _dataModel.Cube.Identities(LookupString(14012))
+        _classification = Classifications.GetClassificationIdentity(ResourceStrings.StringLookup.GetString(13742), _dataModel)
+        _layerClassification = Classifications.GetClassificationIdentity(ResourceStrings.StringLookup.GetString(13766), _dataModel)
+        _fallbackClassification = Classifications.GetClassificationIdentity(ResourceStrings.StringLookup.GetString(13792), _dataModel)
+        _semanticIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(13818))
+        _spaceIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(13866))
+        _columnIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(13894))
+        _slabIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(13924))
+        _beamIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(13956))
+        _levelIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(13984))
+        _heightIdentity = _dataModel.Cube.Identities(ResourceStrings.StringLookup.GetString(14012))
     End Sub
 
 #End Region
@@ -132,10 +132,10 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         If added Then
             Dim rowViews As New RowViewCollection
-            Dim sourceTable As Table = _dataModel.Tables.Item(LookupString(13894))
+            Dim sourceTable As Table = _dataModel.Tables.Item(ResourceStrings.StringLookup.GetString(13894))
             tableView = _modelView.InScopeTables(sourceTable.Key)
             Dim column As ColumnBase
-            column = sourceTable.Columns(LookupString(14054))
+            column = sourceTable.Columns(ResourceStrings.StringLookup.GetString(14054))
             rowViews = GetClassifiedRows(tableView)
             Dim selectedRows As New RowViewCollection
 
@@ -186,7 +186,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         CheckWindowRequirements(dsResults)
         CheckDoors(dsResults)
         CheckSlabs(dsResults)
-        CheckAdditionalRequirements(dsResults)
+        InitializeManualCheckBox(dsResults)
         UpdateStatusIcon()
         FormatGridRows()
     End Sub
@@ -204,7 +204,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Sub OnUpdateButtonClick(sender As Object, e As EventArgs) Handles UpdateButton.Click
         RefreshGrid()
-        UpdateButton.Text = LookupString(14156)
+        UpdateButton.Text = ResourceStrings.StringLookup.GetString(14156)
     End Sub
 
 End Class

@@ -35,11 +35,11 @@ Partial Class ControlSimplebimForIDAICEQuickView
                            My.Resources.INFO_MANUAL_ONESTOREYHIGH, My.Resources.help_s, Nothing, False, Nothing, Nothing)
 
         AddQuickViewRow(m, My.Resources.REQUIREMENT_MANUAL_MISSINGSPACES,
-                           DirectCast(GetManualMissingSpacesResult(), String),
+                           DirectCast(My.Resources.RESULT_MANUAL_MISSINGSPACES, String),
                            My.Resources.INFO_MANUAL_MISSINGSPACES, My.Resources.help_s, Nothing, False, Nothing, Nothing)
 
         AddQuickViewRow(m, My.Resources.REQUIREMENT_MANUAL_OBJECTMISSUSE,
-                           DirectCast(GetManualObjectMisuseResult(), String),
+                           DirectCast(My.Resources.RESULT_MANUAL_OBJECTMISSUSE, String),
                            My.Resources.INFO_MANUAL_OBJECTMISSUSE, My.Resources.help_s, Nothing, False, Nothing, Nothing)
 
     End Sub
@@ -49,8 +49,8 @@ Partial Class ControlSimplebimForIDAICEQuickView
         Dim iLabelledElements As New RowViewCollection
         ' The rest of the method reads flags from this table's columns. The space rows themselves
         ' come from the in-scope view of the active model.
-        Dim spaceTable As Table = _dataModel.Tables(ResourceStrings.StringLookup.dheWfjnNXm(13894))
-        Dim tSpaces As TableView = GetActiveModelView().InScopeTables(spaceTable.Key)
+        Dim spaceTable As Table = _dataModel.Tables(ResourceStrings.StringLookup.GetString(13894))
+        Dim tSpaces As TableView = _modelView.InScopeTables(spaceTable.Key)
         iLabelledElements = GetClassifiedRows(tSpaces)
 
         AddRow(m, My.Resources.OBJECT_TYPE_SPACES)
@@ -84,16 +84,16 @@ Partial Class ControlSimplebimForIDAICEQuickView
         If HasReferenceGeometry AndAlso Not HasNoReferenceGeometry Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY,
                                      My.Resources.RESULT_AUTO_SPACEGEOMETRY_OK,
-                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, DirectCast(GetOkIcon(), Bitmap), My.Resources.model_clean_32, True, iLabelledElements, Nothing)
+                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, DirectCast(My.Resources.ok_s, Bitmap), My.Resources.model_clean_32, True, iLabelledElements, Nothing)
         ElseIf HasNoReferenceGeometry Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY,
                                      My.Resources.RESULT_AUTO_SPACEGEOMETRY_ERROR,
-                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, DirectCast(GetWarnIcon(), Bitmap), My.Resources.model_clean_32, True, iLabelledElements, Nothing)
+                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, DirectCast(My.Resources.warn_s, Bitmap), My.Resources.model_clean_32, True, iLabelledElements, Nothing)
             SetStatus(LoadPhase.Warning)
         Else
-            AddQuickViewRow(m, DirectCast(GetSpaceGeometryRequirement(), String),
+            AddQuickViewRow(m, DirectCast(My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY, String),
                                      My.Resources.RESULT_AUTO_SPACEGEOMETRY_ERROR2,
-                                     DirectCast(GetSpaceGeometryInfo(), String), My.Resources.stop_s, My.Resources.model_clean_32, True, iLabelledElements, Nothing)
+                                     DirectCast(My.Resources.INFO_AUTO_SPACEGEOMETRY, String), My.Resources.stop_s, My.Resources.model_clean_32, True, iLabelledElements, Nothing)
             SetStatus(LoadPhase.Error)
         End If
 
@@ -106,7 +106,7 @@ Partial Class ControlSimplebimForIDAICEQuickView
 
         ' NameCheck takes precedence over a single filtered name. Only the NameCheck row links to
         ' NamesCount. The others link to every classified space.
-        If efljcayN1D(tSpaces, tSpaces.FilteredInColumns(ResourceStrings.StringLookup.dheWfjnNXm(14210)), filteredNamesResults, NameCheck, NamesCount) Then
+        If CollectValues(tSpaces, tSpaces.FilteredInColumns(ResourceStrings.StringLookup.GetString(14210)), filteredNamesResults, NameCheck, NamesCount) Then
             namesFiltered = True
             If filteredNamesResults.Count = 1 Then
                 singleName = True
@@ -118,14 +118,14 @@ Partial Class ControlSimplebimForIDAICEQuickView
         ' string empty, so result texts get nothing appended.
         Dim ffListSRE2 As String = String.Empty
         If filteredNamesResults.Count > 0 Then
-            ffListSRE2 = ResourceStrings.StringLookup.dheWfjnNXm(14246) & My.Resources.VALUES_FROM_MODEL
+            ffListSRE2 = ResourceStrings.StringLookup.GetString(14246) & My.Resources.VALUES_FROM_MODEL
             Dim firstName As Boolean = True
             For Each ffObjectName As String In filteredNamesResults
                 If firstName Then
                     ffListSRE2 &= ffObjectName
                     firstName = False
                 Else
-                    ffListSRE2 = ffListSRE2 & ResourceStrings.StringLookup.dheWfjnNXm(14252) & ffObjectName
+                    ffListSRE2 = ffListSRE2 & ResourceStrings.StringLookup.GetString(14252) & ffObjectName
                 End If
             Next
         End If
@@ -160,10 +160,10 @@ Partial Class ControlSimplebimForIDAICEQuickView
         ' Auto 4 - Overlaps between Spaces
         Dim spaceColumn As ColumnBase = Nothing
         Dim myResultOverlapsVolRows As New RowViewCollection
-        If spaceTable.Columns.Contains(ResourceStrings.StringLookup.dheWfjnNXm(14260)) Then
-            spaceColumn = spaceTable.Columns(ResourceStrings.StringLookup.dheWfjnNXm(14260))
+        If spaceTable.Columns.Contains(ResourceStrings.StringLookup.GetString(14260)) Then
+            spaceColumn = spaceTable.Columns(ResourceStrings.StringLookup.GetString(14260))
         End If
-        Dim SECOND_COLUMN_LABELLING_COLUMN_Base As ColumnBase = spaceTable.Columns(ResourceStrings.StringLookup.dheWfjnNXm(14054))
+        Dim SECOND_COLUMN_LABELLING_COLUMN_Base As ColumnBase = spaceTable.Columns(ResourceStrings.StringLookup.GetString(14054))
 
         ' If the space table has no overlap flag column, no overlap row is added at all and the
         ' status is left as it is.

@@ -21,15 +21,15 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         AddRow(m, My.Resources.OBJECT_TYPE_WALLS)
 
-        Dim wallTable As Table = _dataModel.Tables(ResourceStrings.StringLookup.dheWfjnNXm(13866))
-        Dim wallView As TableView = CType(GetInscopeTableByKey(GetActiveModelView().InScopeTables, GetTableKey(wallTable)), TableView)
+        Dim wallTable As Table = _dataModel.Tables(ResourceStrings.StringLookup.GetString(13866))
+        Dim wallView As TableView = CType(_modelView.InScopeTables(wallTable.Key), TableView)
 
         wallRows = GetClassifiedRows(wallView)
 
         ' With no classified walls, the remaining checks have nothing to inspect, so the run
         ' stops here.
         If wallRows.Count <= 0 Then
-            AddQuickViewRow(m, CStr(GetWallsFoundRequirement()), My.Resources.RESULT_AUTO_WALLSFOUND_ERROR, CStr(GetWallsFoundInfo()), My.Resources.stop_s, CType(GetModelCleanIcon(), Bitmap), True, wallRows, Nothing)
+            AddQuickViewRow(m, CStr(My.Resources.REQUIREMENT_AUTO_WALLSFOUND), My.Resources.RESULT_AUTO_WALLSFOUND_ERROR, CStr(My.Resources.INFO_AUTO_WALLSFOUND), My.Resources.stop_s, CType(My.Resources.model_clean_32, Bitmap), True, wallRows, Nothing)
             SetStatus(LoadPhase.Stopped)
             Exit Sub
         End If
@@ -46,7 +46,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         ' constructionFound is set only when FindWallConstruction returns True. It may still
         ' have filled constructionNames, and those names are shown in any case.
-        If FindWallConstruction(wallView, wallView.FilteredInColumns(ResourceStrings.StringLookup.dheWfjnNXm(14348)), constructionNames, differentConstructions, constructionRows) Then
+        If CollectValues(wallView, wallView.FilteredInColumns(ResourceStrings.StringLookup.GetString(14348)), constructionNames, differentConstructions, constructionRows) Then
             constructionFound = True
             If constructionNames.Count = 1 Then
                 singleConstruction = True
@@ -58,14 +58,14 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Joins the names after the prefix with the looked-up separator. For example, names A
         ' and B give prefix & label & "A" & separator & "B".
         If constructionNames.Count > 0 Then
-            constructionText = CStr(LookupString(14246)) & My.Resources.VALUES_FROM_MODEL
+            constructionText = CStr(ResourceStrings.StringLookup.GetString(14246)) & My.Resources.VALUES_FROM_MODEL
             Dim isFirst As Boolean = True
             For Each constructionName As String In constructionNames
                 If isFirst Then
                     constructionText &= constructionName
                     isFirst = False
                 Else
-                    constructionText = constructionText & ResourceStrings.StringLookup.dheWfjnNXm(14252) & constructionName
+                    constructionText = constructionText & ResourceStrings.StringLookup.GetString(14252) & constructionName
                 End If
             Next
         End If
@@ -79,13 +79,13 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ElseIf differentConstructions Then
             ' Only this branch highlights constructionRows, the walls behind the differing
             ' types, rather than every wall.
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, CStr(GetWallsConstTypeError()) & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, constructionRows, constructionNames)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, CStr(My.Resources.RESULT_AUTO_WALLSCONSTYPE_ERROR2) & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, constructionRows, constructionNames)
             SetStatus(LoadPhase.Warning)
         ElseIf singleConstruction Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, My.Resources.RESULT_AUTO_WALLSCONSTYPE_ERROR3 & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, constructionNames)
             SetStatus(LoadPhase.Warning)
         Else
-            AddQuickViewRow(m, CStr(GetWallsConstTypeRequirement()), My.Resources.RESULT_AUTO_WALLSCONSTYPE_OK & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, constructionNames)
+            AddQuickViewRow(m, CStr(My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE), My.Resources.RESULT_AUTO_WALLSCONSTYPE_OK & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, constructionNames)
         End If
 
         ' External walls
@@ -96,14 +96,14 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim internalRows As RowViewCollection = New RowViewCollection()
         Dim undefinedRows As RowViewCollection = New RowViewCollection()
 
-        PartitionRowsByFlag(wallView, wallView.FilteredInColumns(ResourceStrings.StringLookup.dheWfjnNXm(14428)), externalFound, internalFound, undefinedFound, externalRows, internalRows, undefinedRows)
+        PartitionRowsByFlag(wallView, wallView.FilteredInColumns(ResourceStrings.StringLookup.GetString(14428)), externalFound, internalFound, undefinedFound, externalRows, internalRows, undefinedRows)
 
         ' Having both external and internal walls is the only passing case. A model with only
         ' one kind, or with neither, gets a warning.
         If externalFound And internalFound Then
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, CStr(GetExternalWallOkResult()), My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, CStr(My.Resources.RESULT_AUTO_WALLEXTERNAL_OK), My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
         ElseIf externalFound Then
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_ERROR3, CStr(GetExternalWallInfo()), My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_ERROR3, CStr(My.Resources.INFO_AUTO_WALLEXTERNAL), My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
             SetStatus(LoadPhase.Warning)
         ElseIf internalFound Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_ERROR2, My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
@@ -126,28 +126,28 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' wall missing any link in that chain is skipped without a report.
         For Each wallRow As RowView In wallRows
             Dim materialRow As Row = Nothing
-            If Not wallRow.ModelRow.Helper.TryGetReferencedRow(ResourceStrings.StringLookup.dheWfjnNXm(14466), materialRow) Then
+            If Not wallRow.ModelRow.Helper.TryGetReferencedRow(ResourceStrings.StringLookup.GetString(14466), materialRow) Then
                 Continue For
             End If
 
             Dim materialRows As RowCollection = Nothing
-            If Not materialRow.Helper.TryGetReferencedRows(ResourceStrings.StringLookup.dheWfjnNXm(14530), materialRows) Then
+            If Not materialRow.Helper.TryGetReferencedRows(ResourceStrings.StringLookup.GetString(14530), materialRows) Then
                 Continue For
             End If
 
             For Each materialItem As Row In materialRows
                 layerName = String.Empty
-                If materialItem.Helper.TryGetString(ResourceStrings.StringLookup.dheWfjnNXm(14624), layerName) Then
+                If materialItem.Helper.TryGetString(ResourceStrings.StringLookup.GetString(14624), layerName) Then
                     ' Only layerName is upper-cased here, so this match succeeds only when the
                     ' looked-up value is itself upper-case.
-                    If layerName.ToUpper() = ResourceStrings.StringLookup.dheWfjnNXm(14722) Then
+                    If layerName.ToUpper() = ResourceStrings.StringLookup.GetString(14722) Then
                         layerRows = Nothing
-                        If materialItem.Helper.TryGetReferencedRows(ResourceStrings.StringLookup.dheWfjnNXm(14734), layerRows) Then
+                        If materialItem.Helper.TryGetReferencedRows(ResourceStrings.StringLookup.GetString(14734), layerRows) Then
                             For Each layerRow As Row In layerRows
-                                If CStr(GetTableName(layerRow.Table)).ToUpper() = ResourceStrings.StringLookup.dheWfjnNXm(14794).ToUpper() Then
+                                If CStr(layerRow.Table.Name).ToUpper() = ResourceStrings.StringLookup.GetString(14794).ToUpper() Then
                                     Dim referencedRow As Row = Nothing
-                                    If layerRow.Helper.TryGetReferencedRow(ResourceStrings.StringLookup.dheWfjnNXm(14838), referencedRow) Then
-                                        If referencedRow.Table.Name.ToUpper() = ResourceStrings.StringLookup.dheWfjnNXm(14906).ToUpper() Then
+                                    If layerRow.Helper.TryGetReferencedRow(ResourceStrings.StringLookup.GetString(14838), referencedRow) Then
+                                        If referencedRow.Table.Name.ToUpper() = ResourceStrings.StringLookup.GetString(14906).ToUpper() Then
                                             compositeFound = True
                                             compositeRows.Add(wallRow)
                                         End If
@@ -163,7 +163,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Any composite wall stops the run. The OK row below is added only when none were
         ' found.
         If compositeFound Then
-            AddQuickViewRow(m, CStr(GetCompositeWallRequirement()), My.Resources.RESULT_AUTO_WALLCOMPOSITE_ERROR, My.Resources.INFO_AUTO_WALLCOMPOSITE, My.Resources.stop_s, My.Resources.model_clean_32, True, compositeRows, Nothing)
+            AddQuickViewRow(m, CStr(My.Resources.REQUIREMENT_AUTO_WALLCOMPOSITE), My.Resources.RESULT_AUTO_WALLCOMPOSITE_ERROR, My.Resources.INFO_AUTO_WALLCOMPOSITE, My.Resources.stop_s, My.Resources.model_clean_32, True, compositeRows, Nothing)
             SetStatus(LoadPhase.Stopped)
             Exit Sub
         End If

@@ -27,9 +27,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim _tableDoors As DataModel.Table = _dataModel.Tables(ResourceStrings.StringLookup.GetString(13956))
 
         'DOORS
-        Dim _tableDoorsView As DataModelView.TableView = GetSecondaryHelperResult(Me).InScopeTables(_tableDoors.Key)
+        Dim _tableDoorsView As DataModelView.TableView = _modelView.InScopeTables(_tableDoors.Key)
 
-        Dim doorFlagColumn As DataModel.ColumnBase = _tableDoors.Columns(LookupString(15082))
+        Dim doorFlagColumn As DataModel.ColumnBase = _tableDoors.Columns(ResourceStrings.StringLookup.GetString(15082))
 
         inScopeRows = GetClassifiedRows(_tableDoorsView)
 
@@ -41,7 +41,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         Else
 
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_DOORSFOUND, My.Resources.RESULT_AUTO_DOORSFOUND_ERROR, GetDoorsFoundInfo(), GetWarnIcon(), My.Resources.model_clean_32, True, inScopeRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_DOORSFOUND, My.Resources.RESULT_AUTO_DOORSFOUND_ERROR, My.Resources.INFO_AUTO_DOORSFOUND, My.Resources.warn_s, My.Resources.model_clean_32, True, inScopeRows, Nothing)
 
             SetStatus(LoadPhase.Warning)
 
@@ -75,7 +75,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
                         ' A flagged door counts as standalone when any referenced row's table
                         ' lacks this identity.
-                        If Not GetTableIdentities(referencedRow.Table).Contains(ResourceStrings.StringLookup.GetString(14012)) Then
+                        If Not referencedRow.Table.Identities.Contains(ResourceStrings.StringLookup.GetString(14012)) Then
 
                             foundRows = True
 
@@ -122,7 +122,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim _tableBuildings As DataModel.Table = _dataModel.Tables(ResourceStrings.StringLookup.GetString(13894))
 
         'BUILDINGS
-        Dim _tableBldgsView As DataModelView.TableView = GetActiveModelView().InScopeTables(_tableBuildings.Key)
+        Dim _tableBldgsView As DataModelView.TableView = _modelView.InScopeTables(_tableBuildings.Key)
 
         Dim bodyColumn As DataModel.ColumnBase = _tableBuildings.Columns(ResourceStrings.StringLookup.GetString(14054))
 
@@ -180,7 +180,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         End If
 
-        referenceColumn = GetTableColumns(m.Table)(ResourceStrings.StringLookup.GetString(15176))
+        referenceColumn = m.Table.Columns(ResourceStrings.StringLookup.GetString(15176))
 
         If m.Helper.TryGetReferencedRows(referenceColumn, referencedRows) Then
 
@@ -220,7 +220,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim _tableSlabs As DataModel.Table = _dataModel.Tables(ResourceStrings.StringLookup.GetString(13984))
 
         'slabs
-        Dim _tableSlabsView As DataModelView.TableView = GetActiveModelView().InScopeTables(_tableSlabs.Key)
+        Dim _tableSlabsView As DataModelView.TableView = _modelView.InScopeTables(_tableSlabs.Key)
 
         inScopeRows = GetClassifiedRows(_tableSlabsView)
 
@@ -236,7 +236,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         End If
 
-        AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SLABSFOUND, My.Resources.RESULT_AUTO_SLABSFOUND_OK, GetSlabsFoundInfo(), My.Resources.ok_s, My.Resources.slab_32, True, inScopeRows, Nothing)
+        AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SLABSFOUND, My.Resources.RESULT_AUTO_SLABSFOUND_OK, My.Resources.INFO_AUTO_SLABSFOUND, My.Resources.ok_s, My.Resources.slab_32, True, inScopeRows, Nothing)
 
         Dim typesGrouped = False
 
@@ -295,13 +295,13 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' required one and are not mixed pass.
         If Not typesGrouped Then
 
-            AddQuickViewRow(m, GetSlabTypeRequirement(), My.Resources.RESULT_AUTO_SLABTYPE_ERROR, My.Resources.INFO_AUTO_SLABTYPE, My.Resources.warn_s, GetWallEditIcon(), True, inScopeRows, slabTypes)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SLABTYPE, My.Resources.RESULT_AUTO_SLABTYPE_ERROR, My.Resources.INFO_AUTO_SLABTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, inScopeRows, slabTypes)
 
             SetStatus(LoadPhase.Warning)
 
         ElseIf Not requiredTypeFound Then
 
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SLABTYPE, GetSlabTypeError(), My.Resources.INFO_AUTO_SLABTYPE, My.Resources.warn_s, GetWallEditIcon(), True, inScopeRows, slabTypes)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SLABTYPE, My.Resources.RESULT_AUTO_SLABTYPE_ERROR, My.Resources.INFO_AUTO_SLABTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, inScopeRows, slabTypes)
 
             SetStatus(LoadPhase.Warning)
 
@@ -320,7 +320,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         Else
 
-            AddQuickViewRow(m, GetSlabTypeRequirement(), My.Resources.RESULT_AUTO_SLABTYPE_OK, My.Resources.INFO_AUTO_SLABTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, inScopeRows, slabTypes)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SLABTYPE, My.Resources.RESULT_AUTO_SLABTYPE_OK, My.Resources.INFO_AUTO_SLABTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, inScopeRows, slabTypes)
 
         End If
 
@@ -371,7 +371,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
             Case LoadPhase.Warning
 
-                GetStatusIcon(Me).Image = My.Resources.data_warn
+                _statusIcon.Image = My.Resources.data_warn
 
                 Exit Sub
 
@@ -383,7 +383,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
             Case LoadPhase.OK
 
-                _statusIcon.Image = GetDataOkIcon()
+                _statusIcon.Image = My.Resources.data_ok
 
                 Exit Sub
 

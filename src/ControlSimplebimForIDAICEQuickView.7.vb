@@ -249,7 +249,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
 
         ' Existing result rows are cleared before the classifications are refreshed.
-        GetResultsDataSource().Rows.Clear()
+        dsResults.Rows.Clear()
         RefreshRowClassifications(True)
     End Sub
 #End Region
@@ -278,7 +278,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Sub OnExportPdfClick(sender As Object, e As EventArgs) Handles ugbuttonWritePDF.Click
         Dim pdfwriter As New PDFWriter
-        pdfwriter.ExportToPdf(_mainTitle.Text, GetStatusImage(), GetPdfExporter(), ugResults, tUgc2Egng4(), _rowContexts)
+        pdfwriter.ExportToPdf(_mainTitle.Text, GetStatusImage(), ugPDFWriter, ugResults, _modelPlayer, _rowContexts)
         ' The writer's state is cleared once the export call returns.
         pdfwriter.ClearState()
     End Sub
@@ -302,7 +302,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         If _lastHoveredRow IsNot row Then
             _lastHoveredRow = row
             _lastHoveredColumn = Nothing
-            GetToolTipManager().HideToolTip()
+            UltraToolTipManagerValidation.HideToolTip()
         End If
 
         If row Is Nothing Then Exit Sub
@@ -316,21 +316,21 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         If column Is Nothing Then Exit Sub
 
-        If column.Key <> "ImageStr" Then
-            GetToolTipManager().HideToolTip()
+        If column.Key <> MyResultsConstants.RESULTS_BITMAP_COL_NAME Then
+            UltraToolTipManagerValidation.HideToolTip()
             Exit Sub
         End If
 
         ' The context is looked up by the grid row's index in the data source rows; a row
         ' without a context or thumbnail shows no tooltip.
-        If Not _rowContexts.ContainsKey(GetResultsDataSource().Rows(row.Index)) Then Exit Sub
+        If Not _rowContexts.ContainsKey(dsResults.Rows(row.Index)) Then Exit Sub
 
         Dim bm As RowContext = Nothing
-        bm = _rowContexts(GetResultsDataSource().Rows(row.Index))
+        bm = _rowContexts(dsResults.Rows(row.Index))
 
         If bm.Thumbnail Is Nothing Then Exit Sub
 
-        Dim toolTipInfo As UltraToolTipInfo = New UltraToolTipInfo(String.Empty, ToolTipImage.None, CStr(LookupString(15542)), DefaultableBoolean.[True])
+        Dim toolTipInfo As UltraToolTipInfo = New UltraToolTipInfo(String.Empty, ToolTipImage.None, CStr(ResourceStrings.StringLookup.GetString(15542)), DefaultableBoolean.[True])
 
         toolTipInfo.ToolTipTextStyle = ToolTipTextStyle.Formatted
 
@@ -338,13 +338,24 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' e.g. a 400x300 thumbnail gives a ratio of about 1.333 and a preview of 267x200.
         Dim ratio As Double = bm.Thumbnail.Width / bm.Thumbnail.Height
 
-        toolTipInfo.ToolTipTextFormatted = CStr(LookupString(15562)) & CStr(EncodeImageData(New Bitmap(bm.Thumbnail, New Size(CInt(ratio * 200), 200)))) & CStr(LookupString(15588))
+        toolTipInfo.ToolTipTextFormatted = CStr(ResourceStrings.StringLookup.GetString(15562)) & CStr(EncodeImageData(New Bitmap(bm.Thumbnail, New Size(CInt(ratio * 200), 200)))) & CStr(ResourceStrings.StringLookup.GetString(15588))
 
-        GetToolTipManager().SetUltraToolTip(ugResults, toolTipInfo)
-        GetToolTipManager().ShowToolTip(ugResults)
+        UltraToolTipManagerValidation.SetUltraToolTip(ugResults, toolTipInfo)
+        UltraToolTipManagerValidation.ShowToolTip(ugResults)
 
     End Sub
 
+
+    ''' <summary>
+    ''' The bitmap as base64-encoded PNG data, the form in which the formatted tool tip text
+    ''' carries an image.
+    ''' </summary>
+    Private Function EncodeImageData(image As Bitmap) As String
+        Using stream As New System.IO.MemoryStream
+            image.Save(stream, System.Drawing.Imaging.ImageFormat.Png)
+            Return Convert.ToBase64String(stream.ToArray())
+        End Using
+    End Function
 
 #End Region
 
@@ -356,11 +367,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         If Me._rowContexts.ContainsKey(CType(e.Cell.Row.ListObject, UltraDataRow)) Then
 
             If Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).RowViews IsNot Nothing Then
-                tUgc2Egng4().SetRowViewSelection(DirectCast(Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).RowViews, IEnumerable(Of RowView)))
+                _modelPlayer.SetRowViewSelection(DirectCast(Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).RowViews, IEnumerable(Of RowView)))
             End If
 
         Else
-            tUgc2Egng4().SetRowViewSelection(New RowViewCollection)
+            _modelPlayer.SetRowViewSelection(New RowViewCollection)
         End If
 
 
@@ -372,16 +383,16 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 #Region "Sending Identifiers to SimplebimEditor"
 
 
-    Private Sub CaptureCellImage(sender As Object, e As CellEventArgs)
+    Private Sub CaptureCellImage(sender As Object, e As CellEventArgs) Handles ugResults.ClickCellButton
 
         Select Case e.Cell.Column.Key
-            Case "ImageStr"
+            Case MyResultsConstants.RESULTS_BITMAP_COL_NAME
 
                 Dim mdcVW As New MetadataCollection
 
                 mdcVW.SetItem("VWImage", String.Empty)
 
-                tUgc2Egng4().SendMessage(mdcVW)
+                _modelPlayer.SendMessage(mdcVW)
 
                 ' The clipboard is read after the message is sent; if it holds no bitmap, the
                 ' row keeps its previous thumbnail.
@@ -425,7 +436,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
                     ' The table view is fetched again after the reload so the new column is
                     ' looked up in the reloaded view.
-                    ReloadModelView(m, False, True, False)
+                    _modelPlayer.ReloadActiveModelView(False, True)
 
                     tableView = m.InScopeTables("Columns")
 
@@ -486,13 +497,13 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Function TableHasColumn() As Boolean
         Dim table As Table = Nothing
-        table = _dataModel.Tables.Item(CStr(LookupString(13894)))
+        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(13894)))
 
         If table Is Nothing Then
             Return False
         End If
 
-        If table.Columns(CStr(LookupString(15856))) IsNot Nothing Then
+        If table.Columns(CStr(ResourceStrings.StringLookup.GetString(15856))) IsNot Nothing Then
             Return True
         End If
 
@@ -501,7 +512,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Function HasDefaultColumn() As Boolean
         Dim table As Table = Nothing
-        table = _dataModel.Tables.Item(CStr(LookupString(13866)))
+        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(13866)))
 
         If table Is Nothing Then
             Return False
@@ -516,14 +527,14 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Function HasColumnValues() As Boolean
         Dim table As Table = Nothing
-        table = _dataModel.Tables.Item(CStr(LookupString(13924)))
+        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(13924)))
 
         If table Is Nothing Then
             Return False
         End If
 
         Dim column As ColumnBase = Nothing
-        column = table.Columns(CStr(LookupString(15082)))
+        column = table.Columns(CStr(ResourceStrings.StringLookup.GetString(15082)))
 
         ' True only when the column exists and holds at least one value.
         If column IsNot Nothing AndAlso column.HasValues Then
@@ -537,8 +548,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim table As Table = Nothing
         Dim column As ColumnBase = Nothing
 
-        table = _dataModel.Tables.Item(CStr(LookupString(15332)))
-        column = table.Columns(CStr(LookupString(15880)))
+        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(15332)))
+        column = table.Columns(CStr(ResourceStrings.StringLookup.GetString(15880)))
 
         ' Every row of the table gets True in this column; if the column is missing, nothing
         ' is written.
@@ -550,7 +561,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
     End Sub
 
     Private Function HasClassifiedRows() As Boolean
-        For Each tableView As TableView In GetActiveModelView().InScopeTables
+        For Each tableView As TableView In _modelView.InScopeTables
             If tableView.RowClassifications.HasClassifiedInScopeRows(_classification) Then
                 Return True
             End If
@@ -565,8 +576,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Sub AddRow(ByRef dataSource As UltraDataSource, value As String)
         Dim dataRow As UltraDataRow = dataSource.Rows.Add()
-        dataRow(CStr(LookupString(13162))) = value
-        dataRow(CStr(LookupString(13180))) = String.Empty
+        dataRow(CStr(ResourceStrings.StringLookup.GetString(13162))) = value
+        dataRow(CStr(ResourceStrings.StringLookup.GetString(13180))) = String.Empty
 
         ' Every row added here has its index recorded in the excluded list.
         _excludedRowIndexes.Add(dataRow.Index)

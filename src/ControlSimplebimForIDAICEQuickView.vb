@@ -3,6 +3,21 @@ Imports App.Reflection
 Partial Public Class ControlSimplebimForIDAICEQuickView
     Inherits System.Windows.Forms.UserControl
 
+    'UserControl overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
@@ -14,49 +29,49 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.components = New System.ComponentModel.Container()
         ' A parent index of -1 makes this the root band. It is the only band shown, because
         ' ViewStyle is SingleBand.
-        Dim UltraGridBand1 As Infragistics.Win.UltraWinGrid.UltraGridBand = New Infragistics.Win.UltraWinGrid.UltraGridBand(CStr(LookupString(13130)), -1)
+        Dim UltraGridBand1 As Infragistics.Win.UltraWinGrid.UltraGridBand = New Infragistics.Win.UltraWinGrid.UltraGridBand(CStr(ResourceStrings.StringLookup.GetString(13130)), -1)
         ' Each grid column key is the same lookup key as the matching UltraDataColumn created
         ' below. The grid binds columns by key, so changing one key without the other leaves a
         ' column unbound.
-        Dim UltraGridColumn1 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(LookupString(13146)))
+        Dim UltraGridColumn1 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13146)))
         Dim Appearance1 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
-        Dim UltraGridColumn2 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(LookupString(13162)))
-        Dim UltraGridColumn3 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(LookupString(13180)))
-        Dim UltraGridColumn4 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(LookupString(568)))
-        Dim UltraGridColumn5 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(LookupString(13198)))
+        Dim UltraGridColumn2 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13162)))
+        Dim UltraGridColumn3 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13180)))
+        Dim UltraGridColumn4 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(568)))
+        Dim UltraGridColumn5 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13198)))
         Dim Appearance2 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
-        Dim UltraGridColumn6 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(LookupString(13218)))
+        Dim UltraGridColumn6 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13218)))
         Dim Appearance3 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Dim Appearance4 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Dim Appearance5 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Dim Appearance6 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
-        Dim UltraDataColumn1 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(LookupString(13146)))
-        Dim UltraDataColumn2 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(LookupString(13162)))
-        Dim UltraDataColumn3 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(LookupString(13180)))
-        Dim UltraDataColumn4 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(LookupString(568)))
-        Dim UltraDataColumn5 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(LookupString(13198)))
-        Dim UltraDataColumn6 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(LookupString(13218)))
+        Dim UltraDataColumn1 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13146)))
+        Dim UltraDataColumn2 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13162)))
+        Dim UltraDataColumn3 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13180)))
+        Dim UltraDataColumn4 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(568)))
+        Dim UltraDataColumn5 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13198)))
+        Dim UltraDataColumn6 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13218)))
         Me._mainTitle = New System.Windows.Forms.Label()
-        SetStatusIcon(Me, New System.Windows.Forms.PictureBox())
+        Me._statusIcon = New System.Windows.Forms.PictureBox()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-        SetResultsGrid(Me, New Infragistics.Win.UltraWinGrid.UltraGrid())
-        SetResultsDataSource(New Infragistics.Win.UltraWinDataSource.UltraDataSource(Me.components))
+        Me.ugResults = New Infragistics.Win.UltraWinGrid.UltraGrid()
+        Me.dsResults = New Infragistics.Win.UltraWinDataSource.UltraDataSource(Me.components)
         Me.ugbuttonWritePDF = New Infragistics.Win.Misc.UltraButton()
         Me.UpdateButton = New Infragistics.Win.Misc.UltraButton()
-        SetPdfExporter(New Infragistics.Win.UltraWinGrid.DocumentExport.UltraGridDocumentExporter(Me.components))
-        SetToolTipManager(New Infragistics.Win.UltraWinToolTip.UltraToolTipManager(Me.components))
+        Me.ugPDFWriter = New Infragistics.Win.UltraWinGrid.DocumentExport.UltraGridDocumentExporter(Me.components)
+        Me.UltraToolTipManagerValidation = New Infragistics.Win.UltraWinToolTip.UltraToolTipManager(Me.components)
         ' Every BeginInit and SuspendLayout started here is closed at the end of this method.
         ' Settings made in between are applied together, so the pairs must stay balanced and all
         ' property assignments must stay between them.
         CType(Me._statusIcon, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.TableLayoutPanel1.SuspendLayout()
         CType(Me.ugResults, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(GetResultsDataSource(), System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.dsResults, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         '_mainTitle
         '
-        SetLabelAutoSize(Me._mainTitle, True)
+        Me._mainTitle.AutoSize = True
         Me._mainTitle.Dock = System.Windows.Forms.DockStyle.Fill
         Me._mainTitle.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         ' X of 84 comes from column 0: the 64-pixel icon plus a 10-pixel margin on each side.
@@ -65,7 +80,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me._mainTitle.Name = "_mainTitle"
         ' A height of 64 plus the 10-pixel top and bottom margins makes row 0 84 pixels high, the
         ' same as the icon cell (64 + 10 + 10).
-        CType(GetMainTitle(Me), System.Windows.Forms.Control).Size = New System.Drawing.Size(480, 64)
+        CType(Me._mainTitle, System.Windows.Forms.Control).Size = New System.Drawing.Size(480, 64)
         Me._mainTitle.TabIndex = 5
         '
         '_statusIcon
@@ -78,7 +93,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me._statusIcon.MinimumSize = New System.Drawing.Size(64, 64)
         Me._statusIcon.Name = "_statusIcon"
         Me._statusIcon.Size = New System.Drawing.Size(64, 64)
-        SetPictureTabIndex(Me._statusIcon, 2)
+        Me._statusIcon.TabIndex = 2
         Me._statusIcon.TabStop = False
         '
         'TableLayoutPanel1
@@ -91,12 +106,12 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-        CType(GetTableLayoutPanel(Me), System.Windows.Forms.TableLayoutPanel).Controls.Add(Me._statusIcon, 0, 0)
+        CType(Me.TableLayoutPanel1, System.Windows.Forms.TableLayoutPanel).Controls.Add(Me._statusIcon, 0, 0)
         Me.TableLayoutPanel1.Controls.Add(Me._mainTitle, 1, 0)
         ' The grid is placed in column 0, and SetColumnSpan below stretches it over all three
         ' columns.
-        AddLayoutControl(Me.TableLayoutPanel1.Controls, Me.ugResults, 0, 1)
-        CType(GetPanelControls(GetTableLayoutPanel(Me)), System.Windows.Forms.TableLayoutControlCollection).Add(Me.ugbuttonWritePDF, 2, 2)
+        Me.TableLayoutPanel1.Controls.Add(Me.ugResults, 0, 1)
+        CType(Me.TableLayoutPanel1.Controls, System.Windows.Forms.TableLayoutControlCollection).Add(Me.ugbuttonWritePDF, 2, 2)
         Me.TableLayoutPanel1.Controls.Add(Me.UpdateButton, 2, 0)
         Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
@@ -111,7 +126,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
         ' At 661x500 the grid gets 500 - 84 - 24 = 392 pixels of height, less 2 + 2 of margin,
         ' which gives 388.
-        CType(GetTableLayoutPanel(Me), System.Windows.Forms.Control).Size = New System.Drawing.Size(661, 500)
+        CType(Me.TableLayoutPanel1, System.Windows.Forms.Control).Size = New System.Drawing.Size(661, 500)
         Me.TableLayoutPanel1.TabIndex = 0
         '
         'ugResults
@@ -119,7 +134,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.TableLayoutPanel1.SetColumnSpan(Me.ugResults, 3)
         ' The grid takes its columns and rows from this data source; the band layout below only
         ' styles those columns.
-        Me.ugResults.DataSource = GetResultsDataSource()
+        Me.ugResults.DataSource = Me.dsResults
         Me.ugResults.DisplayLayout.AutoFitStyle = Infragistics.Win.UltraWinGrid.AutoFitStyle.ExtendLastColumn
         ' With cells disabled and RowSelect, a click selects the whole row and never opens a cell
         ' editor.
@@ -139,8 +154,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' column. So the fourth column appears after the button even though its VisiblePosition is
         ' 3.
         UltraGridColumn1.RowLayoutColumnInfo.OriginX = 0
-        SetOriginY(UltraGridColumn1.RowLayoutColumnInfo, 0)
-        SetSpanX(UltraGridColumn1.RowLayoutColumnInfo, 1)
+        UltraGridColumn1.RowLayoutColumnInfo.OriginY = 0
+        UltraGridColumn1.RowLayoutColumnInfo.SpanX = 1
         ' SpanY 2 makes the cell cover both layout rows, so it sits beside both the button and the
         ' cell under it.
         UltraGridColumn1.RowLayoutColumnInfo.SpanY = 2
@@ -149,39 +164,39 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn2.CellActivation = Infragistics.Win.UltraWinGrid.Activation.Disabled
         UltraGridColumn2.CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
         UltraGridColumn2.CellMultiLine = Infragistics.Win.DefaultableBoolean.True
-        UltraGridColumn2.Header.Caption = CStr(LookupString(13364))
+        UltraGridColumn2.Header.Caption = CStr(ResourceStrings.StringLookup.GetString(13364))
         UltraGridColumn2.Header.VisiblePosition = 1
         UltraGridColumn2.RowLayoutColumnInfo.CellInsets.Bottom = 3
         UltraGridColumn2.RowLayoutColumnInfo.CellInsets.Top = 3
-        CType(GetRowLayoutColumnInfo(UltraGridColumn2), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).OriginX = 1
-        SetOriginY(GetRowLayoutColumnInfo(UltraGridColumn2), 0)
+        CType(UltraGridColumn2.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).OriginX = 1
+        UltraGridColumn2.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn2.RowLayoutColumnInfo.PreferredCellSize = New System.Drawing.Size(250, 0)
-        SetSpanX(UltraGridColumn2.RowLayoutColumnInfo, 1)
+        UltraGridColumn2.RowLayoutColumnInfo.SpanX = 1
         UltraGridColumn2.RowLayoutColumnInfo.SpanY = 2
         UltraGridColumn2.SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Disabled
-        SetColumnWidth(UltraGridColumn2, 197)
+        UltraGridColumn2.Width = 197
         UltraGridColumn3.CellActivation = Infragistics.Win.UltraWinGrid.Activation.Disabled
         UltraGridColumn3.CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
         UltraGridColumn3.CellMultiLine = Infragistics.Win.DefaultableBoolean.True
-        UltraGridColumn3.Header.Caption = CStr(LookupString(13376))
+        UltraGridColumn3.Header.Caption = CStr(ResourceStrings.StringLookup.GetString(13376))
         UltraGridColumn3.Header.VisiblePosition = 2
         UltraGridColumn3.RowLayoutColumnInfo.CellInsets.Bottom = 3
-        CType(GetRowLayoutColumnInfo(UltraGridColumn3), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).CellInsets.Top = 3
+        CType(UltraGridColumn3.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).CellInsets.Top = 3
         UltraGridColumn3.RowLayoutColumnInfo.OriginX = 2
         UltraGridColumn3.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn3.RowLayoutColumnInfo.PreferredCellSize = New System.Drawing.Size(250, 0)
         UltraGridColumn3.RowLayoutColumnInfo.SpanX = 1
-        CType(GetRowLayoutColumnInfo(UltraGridColumn3), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).SpanY = 2
+        CType(UltraGridColumn3.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).SpanY = 2
         UltraGridColumn3.SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Disabled
         UltraGridColumn3.Width = 199
         ' ActivateOnly lets the cell take focus, so its text can be selected, but it cannot be
         ' edited.
         UltraGridColumn4.CellActivation = Infragistics.Win.UltraWinGrid.Activation.ActivateOnly
         UltraGridColumn4.CellMultiLine = Infragistics.Win.DefaultableBoolean.True
-        UltraGridColumn4.Header.Caption = CStr(LookupString(13392))
-        SetVisiblePosition(UltraGridColumn4.Header, 3)
+        UltraGridColumn4.Header.Caption = CStr(ResourceStrings.StringLookup.GetString(13392))
+        UltraGridColumn4.Header.VisiblePosition = 3
         UltraGridColumn4.RowLayoutColumnInfo.CellInsets.Bottom = 3
-        CType(GetRowLayoutColumnInfo(UltraGridColumn4), Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).CellInsets.Top = 3
+        CType(UltraGridColumn4.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).CellInsets.Top = 3
         UltraGridColumn4.RowLayoutColumnInfo.OriginX = 4
         UltraGridColumn4.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn4.RowLayoutColumnInfo.SpanX = 1
@@ -202,16 +217,16 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn5.Header.Caption = ""
         UltraGridColumn5.Header.VisiblePosition = 4
         UltraGridColumn5.MinWidth = 32
-        CType(GetCellInsets(UltraGridColumn5.RowLayoutColumnInfo), Infragistics.Win.Layout.Insets).Top = 3
+        CType(UltraGridColumn5.RowLayoutColumnInfo.CellInsets, Infragistics.Win.Layout.Insets).Top = 3
         UltraGridColumn5.RowLayoutColumnInfo.LabelPosition = Infragistics.Win.UltraWinGrid.LabelPosition.Bottom
         ' Keeps the button cell at least 32x32 pixels whatever the row height.
-        SetMinimumCellSize(UltraGridColumn5.RowLayoutColumnInfo, New System.Drawing.Size(32, 32))
+        UltraGridColumn5.RowLayoutColumnInfo.MinimumCellSize = New System.Drawing.Size(32, 32)
         UltraGridColumn5.RowLayoutColumnInfo.OriginX = 3
         UltraGridColumn5.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn5.RowLayoutColumnInfo.PreferredCellSize = New System.Drawing.Size(0, 32)
-        SetSpanX(GetRowLayoutColumnInfo(UltraGridColumn5), 1)
+        UltraGridColumn5.RowLayoutColumnInfo.SpanX = 1
         ' SpanY 1 leaves layout row 1 under the button free for column six.
-        SetSpanY(UltraGridColumn5.RowLayoutColumnInfo, 1)
+        UltraGridColumn5.RowLayoutColumnInfo.SpanY = 1
         UltraGridColumn5.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Button
         UltraGridColumn5.Width = 32
         UltraGridColumn6.Header.VisiblePosition = 5
@@ -227,9 +242,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn6.RowLayoutColumnInfo.SpanY = 1
         UltraGridColumn6.RowLayoutColumnInfo.WeightY = 1.0!
         UltraGridColumn6.Width = 32
-        CType(GetBandColumns(UltraGridBand1), Infragistics.Win.UltraWinGrid.ColumnsCollection).AddRange(New Object() {UltraGridColumn1, UltraGridColumn2, UltraGridColumn3, UltraGridColumn4, UltraGridColumn5, UltraGridColumn6})
+        CType(UltraGridBand1.Columns, Infragistics.Win.UltraWinGrid.ColumnsCollection).AddRange(New Object() {UltraGridColumn1, UltraGridColumn2, UltraGridColumn3, UltraGridColumn4, UltraGridColumn5, UltraGridColumn6})
         UltraGridBand1.Override.ButtonStyle = CType(25, Infragistics.Win.UIElementButtonStyle)
-        CType(GetBandOverride(UltraGridBand1), Infragistics.Win.UltraWinGrid.UltraGridOverride).CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
+        CType(UltraGridBand1.Override, Infragistics.Win.UltraWinGrid.UltraGridOverride).CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
         ' Each row can be resized on its own, but only by dragging row borders. MinRowHeight 1
         ' sets no practical floor.
         UltraGridBand1.Override.RowSizing = Infragistics.Win.UltraWinGrid.RowSizing.Free
@@ -237,11 +252,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' ColumnLayout is what makes the Origin, Span and Weight settings above take effect.
         UltraGridBand1.RowLayoutStyle = Infragistics.Win.UltraWinGrid.RowLayoutStyle.ColumnLayout
         Me.ugResults.DisplayLayout.BandsSerializer.Add(UltraGridBand1)
-        Appearance3.FontData.BoldAsString = CStr(LookupString(13420))
+        Appearance3.FontData.BoldAsString = CStr(ResourceStrings.StringLookup.GetString(13420))
         Appearance3.FontData.SizeInPoints = 10.0!
-        Appearance3.TextHAlignAsString = CStr(LookupString(13432))
-        SetCaptionAppearance(Me.ugResults.DisplayLayout, Appearance3)
-        SetCaptionVisible(Me.ugResults.DisplayLayout, Infragistics.Win.DefaultableBoolean.True)
+        Appearance3.TextHAlignAsString = CStr(ResourceStrings.StringLookup.GetString(13432))
+        Me.ugResults.DisplayLayout.CaptionAppearance = Appearance3
+        Me.ugResults.DisplayLayout.CaptionVisible = Infragistics.Win.DefaultableBoolean.True
         Me.ugResults.DisplayLayout.DefaultSelectedBackColor = System.Drawing.Color.Empty
         Me.ugResults.DisplayLayout.DefaultSelectedForeColor = System.Drawing.Color.Empty
         Appearance4.BackColor = System.Drawing.SystemColors.ActiveBorder
@@ -251,8 +266,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.ugResults.DisplayLayout.GroupByBox.Appearance = Appearance4
         Appearance5.ForeColor = System.Drawing.SystemColors.GrayText
         Me.ugResults.DisplayLayout.GroupByBox.BandLabelAppearance = Appearance5
-        CType(GetGroupByBox(GetDisplayLayout(Me.ugResults)), Infragistics.Win.UltraWinGrid.SpecialBoxBase).BorderStyle = Infragistics.Win.UIElementBorderStyle.InsetSoft
-        SetAppearanceBackColor(Appearance6, GetControlLightColor())
+        CType(Me.ugResults.DisplayLayout.GroupByBox, Infragistics.Win.UltraWinGrid.SpecialBoxBase).BorderStyle = Infragistics.Win.UIElementBorderStyle.InsetSoft
+        Appearance6.BackColor = System.Drawing.SystemColors.ControlLight
         Appearance6.BackColor2 = System.Drawing.SystemColors.Control
         Appearance6.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal
         Appearance6.ForeColor = System.Drawing.SystemColors.GrayText
@@ -264,15 +279,15 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' the arrangement and row order set here stay as shown.
         Me.ugResults.DisplayLayout.Override.AllowColMoving = Infragistics.Win.UltraWinGrid.AllowColMoving.NotAllowed
         Me.ugResults.DisplayLayout.Override.AllowColSwapping = Infragistics.Win.UltraWinGrid.AllowColSwapping.NotAllowed
-        CType(GetResultsGrid(Me), Infragistics.Win.UltraWinGrid.UltraGridBase).DisplayLayout.Override.AllowRowFiltering = Infragistics.Win.DefaultableBoolean.False
+        CType(Me.ugResults, Infragistics.Win.UltraWinGrid.UltraGridBase).DisplayLayout.Override.AllowRowFiltering = Infragistics.Win.DefaultableBoolean.False
         Me.ugResults.DisplayLayout.Override.BorderStyleCell = Infragistics.Win.UIElementBorderStyle.Solid
         Me.ugResults.DisplayLayout.Override.BorderStyleRow = Infragistics.Win.UIElementBorderStyle.Solid
         Me.ugResults.DisplayLayout.Override.MinRowHeight = 1
-        CType(GetLayoutOverride(Me.ugResults.DisplayLayout), Infragistics.Win.UltraWinGrid.UltraGridOverride).RowSelectors = Infragistics.Win.DefaultableBoolean.False
+        CType(Me.ugResults.DisplayLayout.Override, Infragistics.Win.UltraWinGrid.UltraGridOverride).RowSelectors = Infragistics.Win.DefaultableBoolean.False
         ' Only whole rows can be selected, and only one at a time.
         Me.ugResults.DisplayLayout.Override.SelectTypeCell = Infragistics.Win.UltraWinGrid.SelectType.None
         Me.ugResults.DisplayLayout.Override.SelectTypeCol = Infragistics.Win.UltraWinGrid.SelectType.None
-        CType(GetDisplayLayout(Me.ugResults), Infragistics.Win.UltraWinGrid.UltraGridLayout).Override.SelectTypeRow = Infragistics.Win.UltraWinGrid.SelectType.Single
+        CType(Me.ugResults.DisplayLayout, Infragistics.Win.UltraWinGrid.UltraGridLayout).Override.SelectTypeRow = Infragistics.Win.UltraWinGrid.SelectType.Single
         Me.ugResults.DisplayLayout.ScrollStyle = Infragistics.Win.UltraWinGrid.ScrollStyle.Immediate
         Me.ugResults.DisplayLayout.ViewStyle = Infragistics.Win.UltraWinGrid.ViewStyle.SingleBand
         Me.ugResults.DisplayLayout.ViewStyleBand = Infragistics.Win.UltraWinGrid.ViewStyleBand.Horizontal
@@ -282,28 +297,28 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.ugResults.Name = "ugResults"
         Me.ugResults.Size = New System.Drawing.Size(657, 388)
         Me.ugResults.StyleSetName = "SimplebimStyle"
-        CType(GetResultsGrid(Me), System.Windows.Forms.Control).TabIndex = 7
-        Me.ugResults.Text = CStr(LookupString(13480))
+        CType(Me.ugResults, System.Windows.Forms.Control).TabIndex = 7
+        Me.ugResults.Text = CStr(ResourceStrings.StringLookup.GetString(13480))
         '
         'Results data source
         '
-        GetResultsDataSource().AllowAdd = False
-        GetResultsDataSource().AllowDelete = False
+        Me.dsResults.AllowAdd = False
+        Me.dsResults.AllowDelete = False
         ' Only the first data column gets an explicit type; the other five keep the default
         ' DataType.
         UltraDataColumn1.DataType = System.Type.GetTypeFromHandle(ModuleResolver.GetRuntimeTypeHandle(16777255))
-        GetResultsDataSource().Band.Columns.AddRange(New Object() {UltraDataColumn1, UltraDataColumn2, UltraDataColumn3, UltraDataColumn4, UltraDataColumn5, UltraDataColumn6})
+        Me.dsResults.Band.Columns.AddRange(New Object() {UltraDataColumn1, UltraDataColumn2, UltraDataColumn3, UltraDataColumn4, UltraDataColumn5, UltraDataColumn6})
         '
         'ugbuttonWritePDF
         '
         Me.ugbuttonWritePDF.AutoSize = True
         Me.ugbuttonWritePDF.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ugbuttonWritePDF.Location = New System.Drawing.Point(566, 478)
-        CType(GetWritePdfButton(Me), System.Windows.Forms.Control).Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
+        CType(Me.ugbuttonWritePDF, System.Windows.Forms.Control).Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
         Me.ugbuttonWritePDF.Name = "ugbuttonWritePDF"
         Me.ugbuttonWritePDF.Size = New System.Drawing.Size(93, 20)
         Me.ugbuttonWritePDF.TabIndex = 8
-        SetControlText(Me.ugbuttonWritePDF, CStr(LookupString(13556)))
+        Me.ugbuttonWritePDF.Text = CStr(ResourceStrings.StringLookup.GetString(13556))
         '
         'UpdateButton
         '
@@ -316,21 +331,21 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.UpdateButton.ShowFocusRect = False
         Me.UpdateButton.Size = New System.Drawing.Size(77, 64)
         Me.UpdateButton.TabIndex = 9
-        Me.UpdateButton.Text = CStr(LookupString(13610))
+        Me.UpdateButton.Text = CStr(ResourceStrings.StringLookup.GetString(13610))
         '
         'PDF exporter
         '
-        GetPdfExporter().TargetPaperOrientation = Infragistics.Documents.Reports.Report.PageOrientation.Landscape
-        GetPdfExporter().TargetPaperSize = New Infragistics.Documents.Reports.Report.PageSize(595.0!, 842.0!)
+        Me.ugPDFWriter.TargetPaperOrientation = Infragistics.Documents.Reports.Report.PageOrientation.Landscape
+        Me.ugPDFWriter.TargetPaperSize = New Infragistics.Documents.Reports.Report.PageSize(595.0!, 842.0!)
         '
         'Tool tip manager
         '
-        GetToolTipManager().AutoPopDelay = 0
-        SetContainingControl(GetToolTipManager(), Me)
-        GetToolTipManager().InitialDelay = 1000000
+        Me.UltraToolTipManagerValidation.AutoPopDelay = 0
+        Me.UltraToolTipManagerValidation.ContainingControl = Me
+        Me.UltraToolTipManagerValidation.InitialDelay = 1000000
         ' Formatted lets tooltip text carry formatting markup instead of being shown as plain
         ' text.
-        GetToolTipManager().ToolTipTextStyle = Infragistics.Win.ToolTipTextStyle.Formatted
+        Me.UltraToolTipManagerValidation.ToolTipTextStyle = Infragistics.Win.ToolTipTextStyle.Formatted
         '
         'ControlSimplebimForIDAICEQuickView
         '
@@ -343,10 +358,10 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Closes the init and layout suspensions opened at the top. PerformLayout then lays the
         ' table out once, with all children in place.
         CType(Me._statusIcon, System.ComponentModel.ISupportInitialize).EndInit()
-        ResumeControlLayout(Me.TableLayoutPanel1, False)
+        Me.TableLayoutPanel1.ResumeLayout(False)
         Me.TableLayoutPanel1.PerformLayout()
-        EndInitialize(Me.ugResults)
-        CType(GetResultsDataSource(), System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ugResults, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.dsResults, System.ComponentModel.ISupportInitialize).EndInit()
         ' False means no layout is forced here; it runs when the control is next shown or resized.
         Me.ResumeLayout(False)
 

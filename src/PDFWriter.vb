@@ -219,10 +219,10 @@ Public Class PDFWriter
           Handles _ugPDFWriter.RowExporting
     Dim _uGridRow As UltraGridRow = e.GridRow
     ' The grid must have these column keys. Every row is read through them.
-    Dim _uGridCellIcono As UltraGridCell = _uGridRow.Cells("IconColumn")
-    Dim _uGridCellParamName As UltraGridCell = _uGridRow.Cells("hParameterName")
-    Dim _uGridCellParamType As UltraGridCell = _uGridRow.Cells("hParameterType")
-    Dim _uGridCellAttributeName As UltraGridCell = _uGridRow.Cells("AName")
+    Dim _uGridCellIcono As UltraGridCell = _uGridRow.Cells(MyConstants.BITMAP_COL_NAME)
+    Dim _uGridCellParamName As UltraGridCell = _uGridRow.Cells(MyConstants.ACTION_TYPE_COL_NAME)
+    Dim _uGridCellParamType As UltraGridCell = _uGridRow.Cells(MyConstants.SOLUTION_COL_NAME)
+    Dim _uGridCellAttributeName As UltraGridCell = _uGridRow.Cells(MyConstants.COMMENTS_COL_NAME)
 
     ' A row with an empty type is a group heading. A Nothing value also counts as empty here. Each
     ' group starts on a new page and in a new table.

@@ -685,6 +685,29 @@ Partial Public Class ResultReaderIFC2x3
     End Function
 
     ''' <summary>
+    ''' Writes one property value into a space row, under the column of the property set and
+    ''' property, which is made on first use with an identity that SpaceNames keeps. Volumes and
+    ''' lengths are converted from the file's units to the model's.
+    ''' </summary>
+    Private Sub AddResultValue(table As DataModel.Table, row As DataModel.Row, propertySetName As String, propertyName As String, value As Object, typePath As String, model As DataModel.Model)
+        Dim key As String = propertySetName & "." & propertyName
+        Dim converted As Double
+        If Not SpaceNames.ContainsKey(key) Then
+            SpaceNames.Add(key, If(model.Cube.Identities(key), model.Cube.Identities.Add(key, propertySetName, propertyName, Nothing)))
+        End If
+        If Not table.Columns.Contains(key) Then
+            table.Columns.Add(SpaceNames(key), If(TypeOf value Is Double, DataModel.Columns.ColumnType.Decimal, If(TypeOf value Is Int64, DataModel.Columns.ColumnType.Integer, DataModel.Columns.ColumnType.VariationColumn)))
+        End If
+        Select Case UCase(typePath)
+            Case "IFCVOLUMEMEASURE"
+                value = CDbl(value) * GetVolumeConversionFactor()
+            Case "IFCLENGTHMEASURE"
+                If CheckUnitConversionRequest(model, New LengthUnit(_volume.UnitName), CDbl(value), converted) Then value = converted
+        End Select
+        row.Cells.Add(key, value)
+    End Sub
+
+    ''' <summary>
     ''' All reader warnings go through one format, so they read alike in the report.
     ''' </summary>
     Private Sub ReportReaderWarning(message As String)

@@ -15,7 +15,7 @@ Public Class workspaceResults
 
     Public ReadOnly Property Guid As Guid Implements IWorkspaceModule.Guid
         Get
-            Return New Guid("3b0f2ad1-ac40-419a-af28-029101f4d0c7")
+            Return New Guid("D0509361-BE6C-481A-B884-47ADE2B4CA1D")
         End Get
     End Property
 

@@ -37,7 +37,7 @@ Public Class workspaceValidation
 
     Public ReadOnly Property Guid As System.Guid Implements IModule.Guid
         Get
-            Return New System.Guid("a379eeb4-5979-4803-8c31-b8d8939de329")
+            Return New System.Guid("D064B480-0332-4BB7-8A57-09DF59D8D31E")
         End Get
     End Property
 
