@@ -29,7 +29,7 @@ Public Class HostWindow
 
     Public Sub New(modelPath As String, addonPath As String)
         Text = "Example host"
-        Size = New Size(1280, 860)
+        Size = New Size(1600, 1000)
         Dim addon As Reflection.Assembly = Reflection.Assembly.LoadFrom(addonPath)
         _player = New SingleModelPlayer(ModelFile.Load(modelPath, addon))
         Belritro.Simplebim.Editor.Desktop.Common.Broker.Frame.ModelPlayer = _player
@@ -53,7 +53,7 @@ Public Class HostWindow
         Next
         Dim palettes As New ToolStripMenuItem("Palettes")
         For Each paletteModule As IPaletteModule In _modules.OfType(Of IPaletteModule)()
-            Dim item As New ToolStripMenuItem(paletteModule.Name, paletteModule.Image, Sub() OpenPaletteWindow(paletteModule))
+            Dim item As New ToolStripMenuItem(paletteModule.Name, paletteModule.Image, Sub() OpenPaletteWindow(paletteModule.Name, paletteModule.Guid))
             Dim configured = TryCast(paletteModule, IWithModuleConfiguration)
             If configured IsNot Nothing Then
                 For Each setting In configured.Configuration
@@ -61,6 +61,10 @@ Public Class HostWindow
                 Next
             End If
             palettes.DropDownItems.Add(item)
+        Next
+        palettes.DropDownItems.Add(New ToolStripSeparator)
+        For Each hostPalette In {("3D view", New Guid(Belritro.Simplebim.Editor.Desktop.Common.Constants.Palette3D)), ("Tree", TreePaletteGuid), ("Attributes", AttributePaletteGuid)}
+            palettes.DropDownItems.Add(hostPalette.Item1, Nothing, Sub() OpenPaletteWindow(hostPalette.Item1, hostPalette.Item2))
         Next
         Dim file As New ToolStripMenuItem("File")
         file.DropDownItems.Add("Close model", Nothing, Sub() CloseModel())
@@ -151,12 +155,13 @@ Public Class HostWindow
         Return palette
     End Function
 
-    Private Sub OpenPaletteWindow(paletteModule As IPaletteModule)
-        Dim window As New Form With {.Text = paletteModule.Name, .Size = New Size(700, 560), .Owner = Me}
-        Dim palette As Control = CreatePalette(paletteModule.Guid)
+    Private Sub OpenPaletteWindow(name As String, paletteGuid As Guid)
+        Dim window As New Form With {.Text = name, .Size = New Size(700, 560), .Owner = Me}
+        Dim palette As Control = CreatePalette(paletteGuid)
         window.Controls.Add(palette)
         AddHandler window.FormClosed, Sub()
-                                          If _palettes.Remove(palette) Then paletteModule.ClosePalette(palette)
+                                          Dim paletteModule As IPaletteModule = Nothing
+                                          If _palettes.TryGetValue(palette, paletteModule) Then _palettes.Remove(palette) : paletteModule.ClosePalette(palette)
                                       End Sub
         window.Show()
     End Sub
@@ -168,7 +173,7 @@ Public Class HostWindow
         Dim value As String = InputBox(key, paletteModule.Name, configuration.Item(key).Value)
         If value = String.Empty Then Return
         configuration.Item(key).Value = value
-        OpenPaletteWindow(paletteModule)
+        OpenPaletteWindow(paletteModule.Name, paletteModule.Guid)
     End Sub
 
     Private Sub ShowRibbon()
@@ -210,8 +215,13 @@ Public Class HostWindow
         End If
     End Sub
 
+    Private Sub OnSelection(sender As SingleModelPlayer, e As RowViewSelectionChangedEventArgs) Handles _player.RowViewSelectionChanged
+        _status.Text = "Selected: " & String.Join(", ", e.Selection.Cast(Of RowView)().Select(Function(r) RowName(r.ModelRow)))
+    End Sub
+
     Private Sub OnReloaded(sender As SingleModelPlayer, e As EventArgs) Handles _player.ActiveModelViewReloaded
-        For Each palette As IRefreshable In _workspace.AllControls().OfType(Of IRefreshable)()
+        Report("Information", "The active model view is reloaded")
+        For Each palette As IRefreshable In OwnedForms.Cast(Of Control)().Prepend(_workspace).SelectMany(Function(c) c.AllControls()).OfType(Of IRefreshable)()
             palette.RefreshFromModel()
         Next
     End Sub
