@@ -45,7 +45,8 @@ Public Class HostWindow
         For Each addonModule As IDesktopAddonModule In _modules.OfType(Of IDesktopAddonModule)()
             addonModule.ApplicationStartup()
             addons.DropDownItems.Add(New ToolStripMenuItem(addonModule.Name & " - " & addonModule.Description, addonModule.Image) With {
-                .ToolTipText = "Needs " & String.Join(", ", addonModule.Modules)})
+                .ToolTipText = "Needs " & String.Join(", ", addonModule.Modules) & vbLf & String.Join(vbLf,
+                    If(TryCast(addonModule, IWithModuleConfiguration)?.Configuration, New ModuleConfiguration).Select(Function(setting) setting.Key & ": " & setting.Value))})
         Next
         Dim views As New ToolStripMenuItem("Model views")
         For Each view As IModelViewModule In _modules.OfType(Of IModelViewModule)()
