@@ -31,7 +31,9 @@ Namespace Infragistics.Win.UltraWinToolTip
             container?.Add(Me)
         End Sub
 
+        ''' <summary>The tip hides when the mouse leaves the control.</summary>
         Public Sub SetUltraToolTip(control As Control, info As UltraToolTipInfo)
+            If Not _infos.ContainsKey(control) Then AddHandler control.MouseLeave, Sub(sender, e) HideToolTip()
             _infos(control) = info
         End Sub
 
