@@ -44,7 +44,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim constructionNames As New List(Of String)
         Dim constructionText As String
 
-        ' constructionFound is set only when FindWallConstruction returns True. It may still
+        ' constructionFound is set only when CollectValues returns True. It may still
         ' have filled constructionNames, and those names are shown in any case.
         If CollectValues(wallView, wallView.FilteredInColumns(ResourceStrings.StringLookup.GetString(14348)), constructionNames, differentConstructions, constructionRows) Then
             constructionFound = True
