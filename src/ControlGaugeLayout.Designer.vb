@@ -9,6 +9,9 @@ Partial Class ControlGaugeLayout
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing AndAlso _controls IsNot Nothing Then
+                _controls.ForEach(Sub(gauge) gauge.DetachFromModel())
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try

@@ -1,7 +1,7 @@
 Imports Belritro.Simplebim.Developer.Desktop.Players
 
 ''' <summary>
-''' Hosts one to four ControlGauge instances in TLP_Gauges; every gauge is given the same model
+''' Hosts one to nine ControlGauge instances in TLP_Gauges; every gauge is given the same model
 ''' player passed in here.
 ''' </summary>
 Public Class ControlGaugeLayout
@@ -53,19 +53,22 @@ Public Class ControlGaugeLayout
                     TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100 / 3))
                     TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), column, 0)
                 Next
-            Case GaugeLayoutOption.twoXtwo
-                ' Two rows of two gauges, each cell a quarter of the table.
-                TLP_Gauges.ColumnCount = 2
-                TLP_Gauges.RowCount = 2
-                For index As Integer = 0 To 1
-                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50))
-                    TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 50))
+            Case GaugeLayoutOption.twoXtwo, GaugeLayoutOption.threeXthree
+                ' Two rows of two or three rows of three gauges, every cell the same size.
+                Dim gaugesPerSide As Integer = If(layout = GaugeLayoutOption.twoXtwo, 2, 3)
+                TLP_Gauges.ColumnCount = gaugesPerSide
+                TLP_Gauges.RowCount = gaugesPerSide
+                For index As Integer = 0 To gaugesPerSide - 1
+                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100 / gaugesPerSide))
+                    TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 100 / gaugesPerSide))
                 Next
-                For index As Integer = 0 To 3
-                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), index Mod 2, index \ 2)
+                For index As Integer = 0 To gaugesPerSide * gaugesPerSide - 1
+                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), index Mod gaugesPerSide, index \ gaugesPerSide)
                 Next
             Case Else
         End Select
+        ' The gauges are kept so that disposing the layout makes each of them let go of the player.
+        _controls.AddRange(TLP_Gauges.Controls.OfType(Of ControlGauge)())
         TLP_Gauges.ResumeLayout(False)
         TLP_Gauges.PerformLayout()
     End Sub

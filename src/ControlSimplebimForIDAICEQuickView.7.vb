@@ -321,12 +321,13 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
             Exit Sub
         End If
 
-        ' The context is looked up by the grid row's index in the data source rows; a row
-        ' without a context or thumbnail shows no tooltip.
-        If Not _rowContexts.ContainsKey(dsResults.Rows(row.Index)) Then Exit Sub
+        ' The context is looked up by the grid row's data source row, so sorting or grouping the
+        ' grid keeps each thumbnail with its row; a row without a context or thumbnail shows no
+        ' tooltip.
+        If Not _rowContexts.ContainsKey(CType(row.ListObject, UltraDataRow)) Then Exit Sub
 
         Dim bm As RowContext = Nothing
-        bm = _rowContexts(dsResults.Rows(row.Index))
+        bm = _rowContexts(CType(row.ListObject, UltraDataRow))
 
         If bm.Thumbnail Is Nothing Then Exit Sub
 
@@ -395,10 +396,10 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
                 _modelPlayer.SendMessage(mdcVW)
 
                 ' The clipboard is read after the message is sent; if it holds no bitmap, the
-                ' row keeps its previous thumbnail.
+                ' row keeps its previous thumbnail. A row without a context keeps none.
                 Dim iData As IDataObject = Clipboard.GetDataObject()
 
-                If iData.GetDataPresent(GetType(Bitmap)) Then
+                If iData.GetDataPresent(GetType(Bitmap)) AndAlso Me._rowContexts.ContainsKey(CType(e.Cell.Row.ListObject, UltraDataRow)) Then
 
                     Dim map As Bitmap = CType(iData.GetData(GetType(Bitmap)), Bitmap)
                     Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).Thumbnail = map
@@ -418,6 +419,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
             Dim transparencyColumn As ColumnView = Nothing
 
             Dim tableView As TableView = m.InScopeTables("Columns")
+
+            If tableView Is Nothing Then Exit Sub
 
             transparencyColumn = tableView.InScopeColumns("AppearanceTransparency")
 

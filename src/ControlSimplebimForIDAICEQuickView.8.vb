@@ -126,9 +126,11 @@ Public Class BelritroProgressBar
 
         ' Centres the text, for example width 200 and text 60 wide gives 100 - 30 = 70.
         ' Integer division truncates odd halves.
-        Dim textHDis As Integer = ((Me.Width \ 2) - (CInt(CreateGraphics.MeasureString(Me.Value.ToString() + "%", New Font("Arial", 18, FontStyle.Bold)).Width) \ 2))
-        Dim textVDis As Integer = ((Me.Height \ 2) - (CInt(CreateGraphics.MeasureString(Me.Value.ToString() + "%", New Font("Arial", 18, FontStyle.Bold)).Height) \ 2))
-        CreateGraphics.DrawString(Me.Value.ToString() + "%", New Font("Arial", 18, FontStyle.Bold), System.Drawing.Brushes.Black, New PointF(textHDis, textVDis))
+        Using graphics As Graphics = CreateGraphics(), font As New Font("Arial", 18, FontStyle.Bold)
+            Dim textHDis As Integer = ((Me.Width \ 2) - (CInt(graphics.MeasureString(Me.Value.ToString() + "%", font).Width) \ 2))
+            Dim textVDis As Integer = ((Me.Height \ 2) - (CInt(graphics.MeasureString(Me.Value.ToString() + "%", font).Height) \ 2))
+            graphics.DrawString(Me.Value.ToString() + "%", font, System.Drawing.Brushes.Black, New PointF(textHDis, textVDis))
+        End Using
     End Sub
 
 #End Region
@@ -148,8 +150,6 @@ Public Class BelritroProgressBar
                 Return
             Case 133
                 PaintText()
-            Case Else
-                MyBase.WndProc(m)
         End Select
     End Sub
 

@@ -6,5 +6,5 @@ Public Enum GaugeLayoutOption
     two
     three
     twoXtwo
-    threeXthree = three
+    threeXthree
 End Enum

@@ -241,7 +241,7 @@ Public Class PDFWriter
       _ftcProvider.Alignment.Horizontal = Infragistics.Documents.Reports.Report.Alignment.Left
       _ftcProvider.Alignment.Vertical = Infragistics.Documents.Reports.Report.Alignment.Middle
 
-      If _uGridCellParamName.Text.ToLower().StartsWith("Proveedor") Then
+      If _uGridCellParamName.Text.ToLower().StartsWith("proveedor") Then
         ' This flag stays set for the rows that follow, until the next heading. It depends on the
         ' heading being exported before its rows.
         _reportMapping = True

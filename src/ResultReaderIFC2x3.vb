@@ -67,14 +67,21 @@ Partial Public Class ResultReaderIFC2x3
         FileEncoding = My.Application.Info.DirectoryPath & "ESBO"
         Dim ss As String = System.Text.Encoding.Unicode.GetString(System.Text.Encoding.Convert(System.Text.Encoding.UTF8, System.Text.Encoding.Unicode, System.Text.Encoding.UTF8.GetBytes(FileEncoding)))
 
-        dModel = IfcEngine.sdaiOpenModelBNUnicode(1, TransformStringtoInt64(fileToOpen), TransformStringtoInt64(FileEncoding))
+        ' Both names stay pinned until the engine has opened the model.
+        Dim fileHandle, encodingHandle As GCHandle
+        dModel = IfcEngine.sdaiOpenModelBNUnicode(1, TransformStringtoInt64(fileToOpen, fileHandle), TransformStringtoInt64(FileEncoding, encodingHandle))
+        fileHandle.Free()
+        encodingHandle.Free()
         ' A zero handle means the engine could not open the file. Nothing is read, and the view is
         ' not reloaded.
         If dModel = 0 Then Return
-        ReadEntities()
-        ' Every handle taken from dModel is used inside ReadEntities, before the model is closed
-        ' here.
-        IfcEngine.sdaiCloseModel(dModel)
+        Try
+            ReadEntities()
+        Finally
+            ' Every handle taken from dModel is used inside ReadEntities, before the model is
+            ' closed here, also when reading fails.
+            IfcEngine.sdaiCloseModel(dModel)
+        End Try
         ' The view is reloaded after reading and before the column views are looked up below.
         _player.ReloadActiveModelView(True, False)
 
@@ -140,6 +147,7 @@ Partial Public Class ResultReaderIFC2x3
                     ' Attic is rebuilt for every space table, so an instance in the file is only
                     ' matched against rows of the table whose name selected it.
                     FillRowLookup(modelTable)
+                    index = 0
                     While index < memberCount
                         IfcEngine.engiGetAggrElement(extent, index, 6, instance)
                         If instance <> 0 Then
@@ -363,15 +371,21 @@ Partial Public Class ResultReaderIFC2x3
         Next
     End Sub
 
-    Private Function TransformStringtoInt64(value As Object) As Int64
-        Dim handle As GCHandle = GCHandle.Alloc(value, GCHandleType.Pinned)
+    ''' <summary>
+    ''' Pins the value and returns its address; the caller frees the handle once the address is no
+    ''' longer read.
+    ''' </summary>
+    Private Function TransformStringtoInt64(value As Object, ByRef handle As GCHandle) As Int64
+        handle = GCHandle.Alloc(value, GCHandleType.Pinned)
         Dim address As Int64 = handle.AddrOfPinnedObject().ToInt64()
-        handle.Free()
         Return address
     End Function
 
+    ''' <summary>
+    ''' A zero pointer gives String.Empty, so an unset unit name reads as empty text.
+    ''' </summary>
     Private Function NewStringFromPointer(Pointer As Int64) As String
-        Return NewStringFromPointerAnsi(Pointer)
+        Return If(NewStringFromPointerAnsi(Pointer), String.Empty)
     End Function
 
     ' pointer = memory address
@@ -654,9 +668,9 @@ Partial Public Class ResultReaderIFC2x3
 
     Private Function GetVolumeConversionFactor() As Double
         Dim factor As Double
-        ' _volume is never Nothing after SetModelUnits has run. Centimeter gives 0.01 and
-        ' millimeter 0.001. Every other unit, including the imperial ones, also gives 0.001. For
-        ' example, 250 with centimeters becomes 2.5.
+        ' _volume is never Nothing after SetModelUnits has run. Each unit gives its length in
+        ' meters: centimeter 0.01, millimeter 0.001, foot 0.3048, inch 0.0254 and yard 0.9144.
+        ' Any other unit gives 0.001. For example, 250 with centimeters becomes 2.5.
         Select Case _volume.UnitName
             Case DimensionalUnitName.Meter
                 factor = 1
@@ -664,6 +678,12 @@ Partial Public Class ResultReaderIFC2x3
                 factor = 0.01
             Case DimensionalUnitName.Millimeter
                 factor = 0.001
+            Case DimensionalUnitName.Foot
+                factor = 0.3048
+            Case DimensionalUnitName.Inch
+                factor = 0.0254
+            Case DimensionalUnitName.Yard
+                factor = 0.9144
             Case Else
                 factor = 0.001
         End Select

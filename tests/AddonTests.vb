@@ -79,6 +79,13 @@ Public Class AddonTests
 
         Assert.Equal(42, bar.Value)
         Assert.True(DarkPixels(Capture(bar)) > DarkPixels(Capture(plain)) + 20)
+
+        ' Other messages are handled once, as by a plain progress bar.
+        Dim moves As Integer = 0
+        AddHandler bar.MouseMove, Sub() moves += 1
+        Dim message As Message = Message.Create(bar.Handle, &H200, IntPtr.Zero, New IntPtr(5 + (5 << 16)))
+        GetType(BelritroProgressBar).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {message})
+        Assert.Equal(1, moves)
     End Sub
 
     Private Shared Function Capture(control As Control) As Bitmap

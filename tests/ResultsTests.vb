@@ -152,6 +152,7 @@ Public Class ResultsTests
     <InlineData(GaugeLayoutOption.two, 2, 1)>
     <InlineData(GaugeLayoutOption.three, 3, 1)>
     <InlineData(GaugeLayoutOption.twoXtwo, 2, 2)>
+    <InlineData(GaugeLayoutOption.threeXthree, 3, 3)>
     Public Sub LayoutPlacesItsGaugesOnOnePlayer(option_ As GaugeLayoutOption, columnCount As Integer, rowCount As Integer)
         Dim player As SingleModelPlayer = NewPlayer(SpaceModel(), New modelviewResults())
         Dim layout As New ControlGaugeLayout(player, option_)
@@ -164,6 +165,10 @@ Public Class ResultsTests
 
         Drop(gauges.Last(), player.Model.Tables("IfcSpace").Columns("Area"))
         player.SetRowViewSelection(Rows(player, "IfcSpace"))
+        Assert.Equal(100, gauges.Last().UltraRadialGauge.Value)
+
+        layout.Dispose()
+        player.SetRowViewSelection(Rows(player, "IfcSpace").Take(1))
         Assert.Equal(100, gauges.Last().UltraRadialGauge.Value)
     End Sub
 

@@ -56,7 +56,6 @@ Friend Module TestSupport
         AddRow(slabs, (15428, Key(15494)))
         AddRow(slabs, (15428, "Roof"))
         AddTable(model, 15332, (15880, ColumnType.Boolean))
-        model.Tables.Add("Columns", "Columns")
         Return model
     End Function
 
