@@ -67,7 +67,7 @@ Public Class ControlGauge
 
     Private Sub _modelPlayer_RowViewSelectionChanged(sender As SingleModelPlayer, e As RowViewSelectionChangedEventArgs) Handles _modelPlayer.RowViewSelectionChanged
         Dim rowViews As DataModelView.RowViewCollection = New DataModelView.RowViewCollection(e.Selection)
-        Dim _visualValue As Double = 0
+        Dim selectedValue As Double = 0
         If Not _measure Is Nothing Then
             Dim table As Table = Nothing
             If Not _root Is Nothing Then
@@ -87,7 +87,7 @@ Public Class ControlGauge
                         If column IsNot Nothing Then
 
                             If TryGetDoubleValue(column, rowView.ModelRow, outputValue) Then
-                                _visualValue += outputValue
+                                selectedValue += outputValue
                             End If
                         End If
                     End If
@@ -97,7 +97,7 @@ Public Class ControlGauge
                 ' Shows the selected share as a percentage of the total: 25 selected out of a
                 ' total of 200 gives 12.5. A zero total gives Infinity or NaN, not an exception.
                 ' With an empty selection the gauge keeps its previous value.
-                UltraRadialGauge.Value = (_visualValue / _totalValue * 100)
+                UltraRadialGauge.Value = (selectedValue / _totalValue * 100)
 
 
             End If

@@ -327,7 +327,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' X of 574 = 661 - 10 margin - 77 width.
         Me.UpdateButton.Location = New System.Drawing.Point(574, 10)
         Me.UpdateButton.Margin = New System.Windows.Forms.Padding(10, 10, 10, 10)
-        Me.UpdateButton.Name = "upddm_"
+        Me.UpdateButton.Name = "UpdateButton"
         Me.UpdateButton.ShowFocusRect = False
         Me.UpdateButton.Size = New System.Drawing.Size(77, 64)
         Me.UpdateButton.TabIndex = 9

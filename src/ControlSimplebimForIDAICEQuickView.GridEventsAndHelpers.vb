@@ -179,9 +179,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
                         If dict.ContainsKey(dataField) Then
                             dict.Item(dataField).Add(row)
                         Else
-                            Dim nrv As New RowViewCollection
-                            nrv.Add(row)
-                            dict.Add(dataField, nrv)
+                            Dim rows As New RowViewCollection
+                            rows.Add(row)
+                            dict.Add(dataField, rows)
                         End If
                     End If
                 End If
@@ -326,10 +326,10 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' tooltip.
         If Not _rowContexts.ContainsKey(CType(row.ListObject, UltraDataRow)) Then Exit Sub
 
-        Dim bm As RowContext = Nothing
-        bm = _rowContexts(CType(row.ListObject, UltraDataRow))
+        Dim context As RowContext = Nothing
+        context = _rowContexts(CType(row.ListObject, UltraDataRow))
 
-        If bm.Thumbnail Is Nothing Then Exit Sub
+        If context.Thumbnail Is Nothing Then Exit Sub
 
         Dim toolTipInfo As UltraToolTipInfo = New UltraToolTipInfo(String.Empty, ToolTipImage.None, CStr(ResourceStrings.StringLookup.GetString(15542)), DefaultableBoolean.[True])
 
@@ -337,9 +337,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         ' The preview is scaled to a fixed height of 200 with the width kept in proportion,
         ' e.g. a 400x300 thumbnail gives a ratio of about 1.333 and a preview of 267x200.
-        Dim ratio As Double = bm.Thumbnail.Width / bm.Thumbnail.Height
+        Dim ratio As Double = context.Thumbnail.Width / context.Thumbnail.Height
 
-        toolTipInfo.ToolTipTextFormatted = CStr(ResourceStrings.StringLookup.GetString(15562)) & CStr(EncodeImageData(New Bitmap(bm.Thumbnail, New Size(CInt(ratio * 200), 200)))) & CStr(ResourceStrings.StringLookup.GetString(15588))
+        toolTipInfo.ToolTipTextFormatted = CStr(ResourceStrings.StringLookup.GetString(15562)) & CStr(EncodeImageData(New Bitmap(context.Thumbnail, New Size(CInt(ratio * 200), 200)))) & CStr(ResourceStrings.StringLookup.GetString(15588))
 
         UltraToolTipManagerValidation.SetUltraToolTip(ugResults, toolTipInfo)
         UltraToolTipManagerValidation.ShowToolTip(ugResults)
@@ -389,11 +389,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Select Case e.Cell.Column.Key
             Case MyResultsConstants.RESULTS_BITMAP_COL_NAME
 
-                Dim mdcVW As New MetadataCollection
+                Dim message As New MetadataCollection
 
-                mdcVW.SetItem("VWImage", String.Empty)
+                message.SetItem("VWImage", String.Empty)
 
-                _modelPlayer.SendMessage(mdcVW)
+                _modelPlayer.SendMessage(message)
 
                 ' The clipboard is read after the message is sent; if it holds no bitmap, the
                 ' row keeps its previous thumbnail. A row without a context keeps none.

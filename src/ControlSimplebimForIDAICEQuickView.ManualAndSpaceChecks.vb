@@ -116,16 +116,16 @@ Partial Class ControlSimplebimForIDAICEQuickView
         ' Builds a prefix, then the names joined by a separator, with nothing after the last one.
         ' For "A", "B" the result is prefix + "A" + separator + "B". An empty list leaves the
         ' string empty, so result texts get nothing appended.
-        Dim ffListSRE2 As String = String.Empty
+        Dim namesText As String = String.Empty
         If filteredNamesResults.Count > 0 Then
-            ffListSRE2 = ResourceStrings.StringLookup.GetString(14246) & My.Resources.VALUES_FROM_MODEL
+            namesText = ResourceStrings.StringLookup.GetString(14246) & My.Resources.VALUES_FROM_MODEL
             Dim firstName As Boolean = True
-            For Each ffObjectName As String In filteredNamesResults
+            For Each spaceName As String In filteredNamesResults
                 If firstName Then
-                    ffListSRE2 &= ffObjectName
+                    namesText &= spaceName
                     firstName = False
                 Else
-                    ffListSRE2 = ffListSRE2 & ResourceStrings.StringLookup.GetString(14252) & ffObjectName
+                    namesText = namesText & ResourceStrings.StringLookup.GetString(14252) & spaceName
                 End If
             Next
         End If
@@ -133,25 +133,25 @@ Partial Class ControlSimplebimForIDAICEQuickView
         If namesFiltered Then
             If NameCheck Then
                 AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACESNAMES,
-                                     My.Resources.RESULT_AUTO_SPACESNAMES_ERROR2 & ffListSRE2,
+                                     My.Resources.RESULT_AUTO_SPACESNAMES_ERROR2 & namesText,
                                      My.Resources.INFO_AUTO_SPACESNAMES,
                                      My.Resources.warn_s, My.Resources.wall_edit_32, True, NamesCount, filteredNamesResults)
                 SetStatus(LoadPhase.Warning)
             ElseIf singleName Then
                 AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACESNAMES,
-                                     My.Resources.RESULT_AUTO_SPACESNAMES_ERROR3 & ffListSRE2,
+                                     My.Resources.RESULT_AUTO_SPACESNAMES_ERROR3 & namesText,
                                      My.Resources.INFO_AUTO_SPACESNAMES,
                                      My.Resources.warn_s, My.Resources.wall_edit_32, True, iLabelledElements, filteredNamesResults)
                 SetStatus(LoadPhase.Warning)
             Else
                 AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACESNAMES,
-                                     My.Resources.RESULT_AUTO_SPACESNAMES_OK & ffListSRE2,
+                                     My.Resources.RESULT_AUTO_SPACESNAMES_OK & namesText,
                                      My.Resources.INFO_AUTO_SPACESNAMES,
                                      My.Resources.ok_s, My.Resources.wall_edit_32, True, iLabelledElements, filteredNamesResults)
             End If
         Else
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACESNAMES,
-                                 My.Resources.RESULT_AUTO_SPACESNAMES_ERROR & ffListSRE2,
+                                 My.Resources.RESULT_AUTO_SPACESNAMES_ERROR & namesText,
                                  My.Resources.INFO_AUTO_SPACESNAMES,
                                  My.Resources.warn_s, My.Resources.wall_edit_32, True, iLabelledElements, filteredNamesResults)
             SetStatus(LoadPhase.Warning)

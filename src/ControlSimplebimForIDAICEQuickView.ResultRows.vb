@@ -19,29 +19,29 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
     ''' Adds one result row, then stores its views and message list in _rowContexts keyed by
     ''' that row object. bitmapTO and ViewCase are not read here.
     ''' </summary>
-    Private Sub AddQuickViewRow(ByRef ultraDataSourceComment As UltraDataSource, _
+    Private Sub AddQuickViewRow(ByRef dataSource As UltraDataSource, _
              ByVal actionType As String, _
              ByVal solutionText As String, _
              ByVal originalText As String, _
              ByVal bitmap As Bitmap, _
              ByVal bitmapTO As Bitmap, _
              ByVal ViewCase As Boolean, _
-             ByVal comment_ As RowViewCollection,
-             ByVal cid As List(Of String) _
+             ByVal rowViews As RowViewCollection,
+             ByVal messages As List(Of String) _
          )
 
-        Dim ultraRowCommentaries As UltraDataRow = ultraDataSourceComment.Rows.Add()
+        Dim dataRow As UltraDataRow = dataSource.Rows.Add()
 
-        ultraRowCommentaries.Item(MyConstants.BITMAP_COL_NAME) = bitmap
-        ultraRowCommentaries.Item(MyConstants.ACTION_TYPE_COL_NAME) = actionType
-        ultraRowCommentaries.Item(MyConstants.SOLUTION_COL_NAME) = solutionText
-        ultraRowCommentaries.Item(MyConstants.COMMENTS_COL_NAME) = originalText
+        dataRow.Item(MyConstants.BITMAP_COL_NAME) = bitmap
+        dataRow.Item(MyConstants.ACTION_TYPE_COL_NAME) = actionType
+        dataRow.Item(MyConstants.SOLUTION_COL_NAME) = solutionText
+        dataRow.Item(MyConstants.COMMENTS_COL_NAME) = originalText
 
 
-        Dim cid_comment As New RowContext(comment_, cid)
+        Dim context As New RowContext(rowViews, messages)
         ' Dictionary.Add throws on a duplicate key. The key is always the row just created
         ' above, so it is new.
-        _rowContexts.Add(ultraRowCommentaries, cid_comment)
+        _rowContexts.Add(dataRow, context)
 
 
     End Sub
@@ -51,9 +51,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
     ''' </summary>
     Private Sub FormatGridRows()
 
-        Dim rowEnumorator As Infragistics.Win.UltraWinGrid.RowEnumerator = ugResults.Rows.GetEnumerator()
-        While rowEnumorator.MoveNext
-            Dim r As UltraGridRow = rowEnumorator.Current
+        Dim rowEnumerator As Infragistics.Win.UltraWinGrid.RowEnumerator = ugResults.Rows.GetEnumerator()
+        While rowEnumerator.MoveNext
+            Dim r As UltraGridRow = rowEnumerator.Current
             If _excludedRowIndexes.Contains(r.ListIndex) = False Then r.PerformAutoSize() : Continue While
 
 
