@@ -54,7 +54,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         If externalValid Then
           Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSEXTERNAL, My.Resources.RESULT_AUTO_CURTAINWALLSEXTERNAL_OK, My.Resources.INFO_AUTO_CURTAINWALLSEXTERNAL, My.Resources.ok_s, My.Resources.wall_edit_32, True, externalRowViews, Nothing)
         Else
-          Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSEXTERNAL, My.Resources.RESULT_AUTO_CURTAINWALLSEXTERNAL_ERROR3, My.Resources.INFO_AUTO_CURTAINWALLSEXTERNAL, DirectCast(My.Resources.warn_s, Bitmap), My.Resources.wall_edit_32, True, errorRowViews, Nothing)
+          Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSEXTERNAL, My.Resources.RESULT_AUTO_CURTAINWALLSEXTERNAL_ERROR3, My.Resources.INFO_AUTO_CURTAINWALLSEXTERNAL, My.Resources.warn_s, My.Resources.wall_edit_32, True, errorRowViews, Nothing)
           Call Me.SetStatus(LoadPhase.Warning)
         End If
       Else
@@ -111,7 +111,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
       ' the second error appears.
       If losTransparencyEvaluated Then
         If losCurtainWallsAreTransparent Then
-          Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSTRANSPARENT, DirectCast(My.Resources.RESULT_AUTO_CURTAINWALLSTRANSPARENT_OK, String), My.Resources.INFO_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.ok_s, My.Resources.model_clean_32, True, transparentRowViews, Nothing)
+          Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.RESULT_AUTO_CURTAINWALLSTRANSPARENT_OK, My.Resources.INFO_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.ok_s, My.Resources.model_clean_32, True, transparentRowViews, Nothing)
         Else
           Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.RESULT_AUTO_CURTAINWALLSTRANSPARENT_ERROR, My.Resources.INFO_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.warn_s, My.Resources.window_32, True, rowViews, Nothing)
           Call Me.SetStatus(LoadPhase.Warning)
@@ -163,9 +163,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
     ' With no windows only the not-found warning is shown, and all later window checks are
     ' skipped.
     If windowRowViews.Count > 0 Then
-      Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSFOUND, My.Resources.RESULT_AUTO_WINDOWSFOUND_OK, My.Resources.INFO_AUTO_WINDOWSFOUND, My.Resources.ok_s, DirectCast(My.Resources.window_32, Bitmap), True, windowRowViews, Nothing)
+      Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSFOUND, My.Resources.RESULT_AUTO_WINDOWSFOUND_OK, My.Resources.INFO_AUTO_WINDOWSFOUND, My.Resources.ok_s, My.Resources.window_32, True, windowRowViews, Nothing)
     Else
-      Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSFOUND, My.Resources.RESULT_AUTO_WINDOWSFOUND_ERROR, DirectCast(My.Resources.INFO_AUTO_WINDOWSFOUND, String), My.Resources.warn_s, My.Resources.model_clean_32, True, windowRowViews, Nothing)
+      Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSFOUND, My.Resources.RESULT_AUTO_WINDOWSFOUND_ERROR, My.Resources.INFO_AUTO_WINDOWSFOUND, My.Resources.warn_s, My.Resources.model_clean_32, True, windowRowViews, Nothing)
       Call Me.SetStatus(LoadPhase.Warning)
       Exit Sub
     End If
@@ -218,7 +218,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR2 & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, consTypeViews, consTypes)
         Call Me.SetStatus(LoadPhase.Warning)
       ElseIf losConstTypeHasOneValue Then
-        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR3 & constType, DirectCast(My.Resources.INFO_AUTO_WINDOWSCONSTYPE, String), My.Resources.warn_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
+        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR3 & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
         Call Me.SetStatus(LoadPhase.Warning)
       Else
         Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_OK & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
@@ -260,7 +260,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSTANDALONE, My.Resources.RESULT_AUTO_WINDOWSTANDALONE_ERROR, My.Resources.INFO_AUTO_WINDOWSTANDALONE, My.Resources.warn_s, My.Resources.model_clean_32, True, standAloneErrorRowViews, Nothing)
         Call Me.SetStatus(LoadPhase.Warning)
       Else
-        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSTANDALONE, My.Resources.RESULT_AUTO_WINDOWSTANDALONE_OK, DirectCast(My.Resources.INFO_AUTO_WINDOWSTANDALONE, String), My.Resources.ok_s, My.Resources.window_32, True, windowRowViews, Nothing)
+        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSTANDALONE, My.Resources.RESULT_AUTO_WINDOWSTANDALONE_OK, My.Resources.INFO_AUTO_WINDOWSTANDALONE, My.Resources.ok_s, My.Resources.window_32, True, windowRowViews, Nothing)
       End If
     End If
 
@@ -280,7 +280,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
       Next
 
       If losWindowsAreMisplaced Then
-        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWPLACEMENT, My.Resources.RESULT_AUTO_WINDOWPLACEMENT_ERROR, My.Resources.INFO_AUTO_WINDOWPLACEMENT, DirectCast(My.Resources.warn_s, Bitmap), My.Resources.model_clean_32, True, placementErrorRowViews, Nothing)
+        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWPLACEMENT, My.Resources.RESULT_AUTO_WINDOWPLACEMENT_ERROR, My.Resources.INFO_AUTO_WINDOWPLACEMENT, My.Resources.warn_s, My.Resources.model_clean_32, True, placementErrorRowViews, Nothing)
         Call Me.SetStatus(LoadPhase.Warning)
       Else
         Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWPLACEMENT, My.Resources.RESULT_AUTO_WINDOWPLACEMENT_OK, My.Resources.INFO_AUTO_WINDOWPLACEMENT, My.Resources.ok_s, My.Resources.window_32, True, windowRowViews, Nothing)

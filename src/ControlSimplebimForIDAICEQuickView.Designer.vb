@@ -29,28 +29,28 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.components = New System.ComponentModel.Container()
         ' A parent index of -1 makes this the root band. It is the only band shown, because
         ' ViewStyle is SingleBand.
-        Dim UltraGridBand1 As Infragistics.Win.UltraWinGrid.UltraGridBand = New Infragistics.Win.UltraWinGrid.UltraGridBand(CStr(ResourceStrings.StringLookup.GetString(13130)), -1)
+        Dim UltraGridBand1 As Infragistics.Win.UltraWinGrid.UltraGridBand = New Infragistics.Win.UltraWinGrid.UltraGridBand(ResourceStrings.StringLookup.GetString(13130), -1)
         ' Each grid column key is the same lookup key as the matching UltraDataColumn created
         ' below. The grid binds columns by key, so changing one key without the other leaves a
         ' column unbound.
-        Dim UltraGridColumn1 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13146)))
+        Dim UltraGridColumn1 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(ResourceStrings.StringLookup.GetString(13146))
         Dim Appearance1 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
-        Dim UltraGridColumn2 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13162)))
-        Dim UltraGridColumn3 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13180)))
-        Dim UltraGridColumn4 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(568)))
-        Dim UltraGridColumn5 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13198)))
+        Dim UltraGridColumn2 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(ResourceStrings.StringLookup.GetString(13162))
+        Dim UltraGridColumn3 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(ResourceStrings.StringLookup.GetString(13180))
+        Dim UltraGridColumn4 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(ResourceStrings.StringLookup.GetString(568))
+        Dim UltraGridColumn5 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(ResourceStrings.StringLookup.GetString(13198))
         Dim Appearance2 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
-        Dim UltraGridColumn6 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(CStr(ResourceStrings.StringLookup.GetString(13218)))
+        Dim UltraGridColumn6 As Infragistics.Win.UltraWinGrid.UltraGridColumn = New Infragistics.Win.UltraWinGrid.UltraGridColumn(ResourceStrings.StringLookup.GetString(13218))
         Dim Appearance3 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Dim Appearance4 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Dim Appearance5 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
         Dim Appearance6 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance()
-        Dim UltraDataColumn1 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13146)))
-        Dim UltraDataColumn2 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13162)))
-        Dim UltraDataColumn3 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13180)))
-        Dim UltraDataColumn4 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(568)))
-        Dim UltraDataColumn5 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13198)))
-        Dim UltraDataColumn6 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(CStr(ResourceStrings.StringLookup.GetString(13218)))
+        Dim UltraDataColumn1 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(ResourceStrings.StringLookup.GetString(13146))
+        Dim UltraDataColumn2 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(ResourceStrings.StringLookup.GetString(13162))
+        Dim UltraDataColumn3 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(ResourceStrings.StringLookup.GetString(13180))
+        Dim UltraDataColumn4 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(ResourceStrings.StringLookup.GetString(568))
+        Dim UltraDataColumn5 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(ResourceStrings.StringLookup.GetString(13198))
+        Dim UltraDataColumn6 As Infragistics.Win.UltraWinDataSource.UltraDataColumn = New Infragistics.Win.UltraWinDataSource.UltraDataColumn(ResourceStrings.StringLookup.GetString(13218))
         Me._mainTitle = New System.Windows.Forms.Label()
         Me._statusIcon = New System.Windows.Forms.PictureBox()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
@@ -80,7 +80,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me._mainTitle.Name = "_mainTitle"
         ' A height of 64 plus the 10-pixel top and bottom margins makes row 0 84 pixels high, the
         ' same as the icon cell (64 + 10 + 10).
-        CType(Me._mainTitle, System.Windows.Forms.Control).Size = New System.Drawing.Size(480, 64)
+        Me._mainTitle.Size = New System.Drawing.Size(480, 64)
         Me._mainTitle.TabIndex = 5
         '
         '_statusIcon
@@ -106,12 +106,12 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-        CType(Me.TableLayoutPanel1, System.Windows.Forms.TableLayoutPanel).Controls.Add(Me._statusIcon, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me._statusIcon, 0, 0)
         Me.TableLayoutPanel1.Controls.Add(Me._mainTitle, 1, 0)
         ' The grid is placed in column 0, and SetColumnSpan below stretches it over all three
         ' columns.
         Me.TableLayoutPanel1.Controls.Add(Me.ugResults, 0, 1)
-        CType(Me.TableLayoutPanel1.Controls, System.Windows.Forms.TableLayoutControlCollection).Add(Me.ugbuttonWritePDF, 2, 2)
+        Me.TableLayoutPanel1.Controls.Add(Me.ugbuttonWritePDF, 2, 2)
         Me.TableLayoutPanel1.Controls.Add(Me.UpdateButton, 2, 0)
         Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
@@ -126,7 +126,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
         ' At 661x500 the grid gets 500 - 84 - 24 = 392 pixels of height, less 2 + 2 of margin,
         ' which gives 388.
-        CType(Me.TableLayoutPanel1, System.Windows.Forms.Control).Size = New System.Drawing.Size(661, 500)
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(661, 500)
         Me.TableLayoutPanel1.TabIndex = 0
         '
         'ugResults
@@ -164,11 +164,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn2.CellActivation = Infragistics.Win.UltraWinGrid.Activation.Disabled
         UltraGridColumn2.CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
         UltraGridColumn2.CellMultiLine = Infragistics.Win.DefaultableBoolean.True
-        UltraGridColumn2.Header.Caption = CStr(ResourceStrings.StringLookup.GetString(13364))
+        UltraGridColumn2.Header.Caption = ResourceStrings.StringLookup.GetString(13364)
         UltraGridColumn2.Header.VisiblePosition = 1
         UltraGridColumn2.RowLayoutColumnInfo.CellInsets.Bottom = 3
         UltraGridColumn2.RowLayoutColumnInfo.CellInsets.Top = 3
-        CType(UltraGridColumn2.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).OriginX = 1
+        UltraGridColumn2.RowLayoutColumnInfo.OriginX = 1
         UltraGridColumn2.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn2.RowLayoutColumnInfo.PreferredCellSize = New System.Drawing.Size(250, 0)
         UltraGridColumn2.RowLayoutColumnInfo.SpanX = 1
@@ -178,25 +178,25 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn3.CellActivation = Infragistics.Win.UltraWinGrid.Activation.Disabled
         UltraGridColumn3.CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
         UltraGridColumn3.CellMultiLine = Infragistics.Win.DefaultableBoolean.True
-        UltraGridColumn3.Header.Caption = CStr(ResourceStrings.StringLookup.GetString(13376))
+        UltraGridColumn3.Header.Caption = ResourceStrings.StringLookup.GetString(13376)
         UltraGridColumn3.Header.VisiblePosition = 2
         UltraGridColumn3.RowLayoutColumnInfo.CellInsets.Bottom = 3
-        CType(UltraGridColumn3.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).CellInsets.Top = 3
+        UltraGridColumn3.RowLayoutColumnInfo.CellInsets.Top = 3
         UltraGridColumn3.RowLayoutColumnInfo.OriginX = 2
         UltraGridColumn3.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn3.RowLayoutColumnInfo.PreferredCellSize = New System.Drawing.Size(250, 0)
         UltraGridColumn3.RowLayoutColumnInfo.SpanX = 1
-        CType(UltraGridColumn3.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).SpanY = 2
+        UltraGridColumn3.RowLayoutColumnInfo.SpanY = 2
         UltraGridColumn3.SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Disabled
         UltraGridColumn3.Width = 199
         ' ActivateOnly lets the cell take focus, so its text can be selected, but it cannot be
         ' edited.
         UltraGridColumn4.CellActivation = Infragistics.Win.UltraWinGrid.Activation.ActivateOnly
         UltraGridColumn4.CellMultiLine = Infragistics.Win.DefaultableBoolean.True
-        UltraGridColumn4.Header.Caption = CStr(ResourceStrings.StringLookup.GetString(13392))
+        UltraGridColumn4.Header.Caption = ResourceStrings.StringLookup.GetString(13392)
         UltraGridColumn4.Header.VisiblePosition = 3
         UltraGridColumn4.RowLayoutColumnInfo.CellInsets.Bottom = 3
-        CType(UltraGridColumn4.RowLayoutColumnInfo, Infragistics.Win.UltraWinGrid.RowLayoutColumnInfo).CellInsets.Top = 3
+        UltraGridColumn4.RowLayoutColumnInfo.CellInsets.Top = 3
         UltraGridColumn4.RowLayoutColumnInfo.OriginX = 4
         UltraGridColumn4.RowLayoutColumnInfo.OriginY = 0
         UltraGridColumn4.RowLayoutColumnInfo.SpanX = 1
@@ -217,7 +217,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn5.Header.Caption = ""
         UltraGridColumn5.Header.VisiblePosition = 4
         UltraGridColumn5.MinWidth = 32
-        CType(UltraGridColumn5.RowLayoutColumnInfo.CellInsets, Infragistics.Win.Layout.Insets).Top = 3
+        UltraGridColumn5.RowLayoutColumnInfo.CellInsets.Top = 3
         UltraGridColumn5.RowLayoutColumnInfo.LabelPosition = Infragistics.Win.UltraWinGrid.LabelPosition.Bottom
         ' Keeps the button cell at least 32x32 pixels whatever the row height.
         UltraGridColumn5.RowLayoutColumnInfo.MinimumCellSize = New System.Drawing.Size(32, 32)
@@ -242,9 +242,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         UltraGridColumn6.RowLayoutColumnInfo.SpanY = 1
         UltraGridColumn6.RowLayoutColumnInfo.WeightY = 1.0!
         UltraGridColumn6.Width = 32
-        CType(UltraGridBand1.Columns, Infragistics.Win.UltraWinGrid.ColumnsCollection).AddRange(New Object() {UltraGridColumn1, UltraGridColumn2, UltraGridColumn3, UltraGridColumn4, UltraGridColumn5, UltraGridColumn6})
+        UltraGridBand1.Columns.AddRange(New Object() {UltraGridColumn1, UltraGridColumn2, UltraGridColumn3, UltraGridColumn4, UltraGridColumn5, UltraGridColumn6})
         UltraGridBand1.Override.ButtonStyle = CType(25, Infragistics.Win.UIElementButtonStyle)
-        CType(UltraGridBand1.Override, Infragistics.Win.UltraWinGrid.UltraGridOverride).CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
+        UltraGridBand1.Override.CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.RowSelect
         ' Each row can be resized on its own, but only by dragging row borders. MinRowHeight 1
         ' sets no practical floor.
         UltraGridBand1.Override.RowSizing = Infragistics.Win.UltraWinGrid.RowSizing.Free
@@ -252,9 +252,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' ColumnLayout is what makes the Origin, Span and Weight settings above take effect.
         UltraGridBand1.RowLayoutStyle = Infragistics.Win.UltraWinGrid.RowLayoutStyle.ColumnLayout
         Me.ugResults.DisplayLayout.BandsSerializer.Add(UltraGridBand1)
-        Appearance3.FontData.BoldAsString = CStr(ResourceStrings.StringLookup.GetString(13420))
+        Appearance3.FontData.BoldAsString = ResourceStrings.StringLookup.GetString(13420)
         Appearance3.FontData.SizeInPoints = 10.0!
-        Appearance3.TextHAlignAsString = CStr(ResourceStrings.StringLookup.GetString(13432))
+        Appearance3.TextHAlignAsString = ResourceStrings.StringLookup.GetString(13432)
         Me.ugResults.DisplayLayout.CaptionAppearance = Appearance3
         Me.ugResults.DisplayLayout.CaptionVisible = Infragistics.Win.DefaultableBoolean.True
         Me.ugResults.DisplayLayout.DefaultSelectedBackColor = System.Drawing.Color.Empty
@@ -266,7 +266,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.ugResults.DisplayLayout.GroupByBox.Appearance = Appearance4
         Appearance5.ForeColor = System.Drawing.SystemColors.GrayText
         Me.ugResults.DisplayLayout.GroupByBox.BandLabelAppearance = Appearance5
-        CType(Me.ugResults.DisplayLayout.GroupByBox, Infragistics.Win.UltraWinGrid.SpecialBoxBase).BorderStyle = Infragistics.Win.UIElementBorderStyle.InsetSoft
+        Me.ugResults.DisplayLayout.GroupByBox.BorderStyle = Infragistics.Win.UIElementBorderStyle.InsetSoft
         Appearance6.BackColor = System.Drawing.SystemColors.ControlLight
         Appearance6.BackColor2 = System.Drawing.SystemColors.Control
         Appearance6.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal
@@ -279,15 +279,15 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' the arrangement and row order set here stay as shown.
         Me.ugResults.DisplayLayout.Override.AllowColMoving = Infragistics.Win.UltraWinGrid.AllowColMoving.NotAllowed
         Me.ugResults.DisplayLayout.Override.AllowColSwapping = Infragistics.Win.UltraWinGrid.AllowColSwapping.NotAllowed
-        CType(Me.ugResults, Infragistics.Win.UltraWinGrid.UltraGridBase).DisplayLayout.Override.AllowRowFiltering = Infragistics.Win.DefaultableBoolean.False
+        Me.ugResults.DisplayLayout.Override.AllowRowFiltering = Infragistics.Win.DefaultableBoolean.False
         Me.ugResults.DisplayLayout.Override.BorderStyleCell = Infragistics.Win.UIElementBorderStyle.Solid
         Me.ugResults.DisplayLayout.Override.BorderStyleRow = Infragistics.Win.UIElementBorderStyle.Solid
         Me.ugResults.DisplayLayout.Override.MinRowHeight = 1
-        CType(Me.ugResults.DisplayLayout.Override, Infragistics.Win.UltraWinGrid.UltraGridOverride).RowSelectors = Infragistics.Win.DefaultableBoolean.False
+        Me.ugResults.DisplayLayout.Override.RowSelectors = Infragistics.Win.DefaultableBoolean.False
         ' Only whole rows can be selected, and only one at a time.
         Me.ugResults.DisplayLayout.Override.SelectTypeCell = Infragistics.Win.UltraWinGrid.SelectType.None
         Me.ugResults.DisplayLayout.Override.SelectTypeCol = Infragistics.Win.UltraWinGrid.SelectType.None
-        CType(Me.ugResults.DisplayLayout, Infragistics.Win.UltraWinGrid.UltraGridLayout).Override.SelectTypeRow = Infragistics.Win.UltraWinGrid.SelectType.Single
+        Me.ugResults.DisplayLayout.Override.SelectTypeRow = Infragistics.Win.UltraWinGrid.SelectType.Single
         Me.ugResults.DisplayLayout.ScrollStyle = Infragistics.Win.UltraWinGrid.ScrollStyle.Immediate
         Me.ugResults.DisplayLayout.ViewStyle = Infragistics.Win.UltraWinGrid.ViewStyle.SingleBand
         Me.ugResults.DisplayLayout.ViewStyleBand = Infragistics.Win.UltraWinGrid.ViewStyleBand.Horizontal
@@ -297,8 +297,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.ugResults.Name = "ugResults"
         Me.ugResults.Size = New System.Drawing.Size(657, 388)
         Me.ugResults.StyleSetName = "SimplebimStyle"
-        CType(Me.ugResults, System.Windows.Forms.Control).TabIndex = 7
-        Me.ugResults.Text = CStr(ResourceStrings.StringLookup.GetString(13480))
+        Me.ugResults.TabIndex = 7
+        Me.ugResults.Text = ResourceStrings.StringLookup.GetString(13480)
         '
         'Results data source
         '
@@ -314,11 +314,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.ugbuttonWritePDF.AutoSize = True
         Me.ugbuttonWritePDF.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ugbuttonWritePDF.Location = New System.Drawing.Point(566, 478)
-        CType(Me.ugbuttonWritePDF, System.Windows.Forms.Control).Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
+        Me.ugbuttonWritePDF.Margin = New System.Windows.Forms.Padding(2, 2, 2, 2)
         Me.ugbuttonWritePDF.Name = "ugbuttonWritePDF"
         Me.ugbuttonWritePDF.Size = New System.Drawing.Size(93, 20)
         Me.ugbuttonWritePDF.TabIndex = 8
-        Me.ugbuttonWritePDF.Text = CStr(ResourceStrings.StringLookup.GetString(13556))
+        Me.ugbuttonWritePDF.Text = ResourceStrings.StringLookup.GetString(13556)
         '
         'UpdateButton
         '
@@ -331,7 +331,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Me.UpdateButton.ShowFocusRect = False
         Me.UpdateButton.Size = New System.Drawing.Size(77, 64)
         Me.UpdateButton.TabIndex = 9
-        Me.UpdateButton.Text = CStr(ResourceStrings.StringLookup.GetString(13610))
+        Me.UpdateButton.Text = ResourceStrings.StringLookup.GetString(13610)
         '
         'PDF exporter
         '

@@ -331,7 +331,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
         If context.Thumbnail Is Nothing Then Exit Sub
 
-        Dim toolTipInfo As UltraToolTipInfo = New UltraToolTipInfo(String.Empty, ToolTipImage.None, CStr(ResourceStrings.StringLookup.GetString(15542)), DefaultableBoolean.[True])
+        Dim toolTipInfo As UltraToolTipInfo = New UltraToolTipInfo(String.Empty, ToolTipImage.None, ResourceStrings.StringLookup.GetString(15542), DefaultableBoolean.[True])
 
         toolTipInfo.ToolTipTextStyle = ToolTipTextStyle.Formatted
 
@@ -339,7 +339,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' e.g. a 400x300 thumbnail gives a ratio of about 1.333 and a preview of 267x200.
         Dim ratio As Double = context.Thumbnail.Width / context.Thumbnail.Height
 
-        toolTipInfo.ToolTipTextFormatted = CStr(ResourceStrings.StringLookup.GetString(15562)) & CStr(EncodeImageData(New Bitmap(context.Thumbnail, New Size(CInt(ratio * 200), 200)))) & CStr(ResourceStrings.StringLookup.GetString(15588))
+        toolTipInfo.ToolTipTextFormatted = ResourceStrings.StringLookup.GetString(15562) & EncodeImageData(New Bitmap(context.Thumbnail, New Size(CInt(ratio * 200), 200))) & ResourceStrings.StringLookup.GetString(15588)
 
         UltraToolTipManagerValidation.SetUltraToolTip(ugResults, toolTipInfo)
         UltraToolTipManagerValidation.ShowToolTip(ugResults)
@@ -368,7 +368,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         If Me._rowContexts.ContainsKey(CType(e.Cell.Row.ListObject, UltraDataRow)) Then
 
             If Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).RowViews IsNot Nothing Then
-                _modelPlayer.SetRowViewSelection(DirectCast(Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).RowViews, IEnumerable(Of RowView)))
+                _modelPlayer.SetRowViewSelection(Me._rowContexts(CType(e.Cell.Row.ListObject, UltraDataRow)).RowViews)
             End If
 
         Else
@@ -500,13 +500,13 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Function TableHasColumn() As Boolean
         Dim table As Table = Nothing
-        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(13894)))
+        table = _dataModel.Tables.Item(ResourceStrings.StringLookup.GetString(13894))
 
         If table Is Nothing Then
             Return False
         End If
 
-        If table.Columns(CStr(ResourceStrings.StringLookup.GetString(15856))) IsNot Nothing Then
+        If table.Columns(ResourceStrings.StringLookup.GetString(15856)) IsNot Nothing Then
             Return True
         End If
 
@@ -515,7 +515,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Function HasDefaultColumn() As Boolean
         Dim table As Table = Nothing
-        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(13866)))
+        table = _dataModel.Tables.Item(ResourceStrings.StringLookup.GetString(13866))
 
         If table Is Nothing Then
             Return False
@@ -530,14 +530,14 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Function HasColumnValues() As Boolean
         Dim table As Table = Nothing
-        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(13924)))
+        table = _dataModel.Tables.Item(ResourceStrings.StringLookup.GetString(13924))
 
         If table Is Nothing Then
             Return False
         End If
 
         Dim column As ColumnBase = Nothing
-        column = table.Columns(CStr(ResourceStrings.StringLookup.GetString(15082)))
+        column = table.Columns(ResourceStrings.StringLookup.GetString(15082))
 
         ' True only when the column exists and holds at least one value.
         If column IsNot Nothing AndAlso column.HasValues Then
@@ -551,8 +551,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         Dim table As Table = Nothing
         Dim column As ColumnBase = Nothing
 
-        table = _dataModel.Tables.Item(CStr(ResourceStrings.StringLookup.GetString(15332)))
-        column = table.Columns(CStr(ResourceStrings.StringLookup.GetString(15880)))
+        table = _dataModel.Tables.Item(ResourceStrings.StringLookup.GetString(15332))
+        column = table.Columns(ResourceStrings.StringLookup.GetString(15880))
 
         ' Every row of the table gets True in this column; if the column is missing, nothing
         ' is written.
@@ -579,8 +579,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     Private Sub AddRow(ByRef dataSource As UltraDataSource, value As String)
         Dim dataRow As UltraDataRow = dataSource.Rows.Add()
-        dataRow(CStr(ResourceStrings.StringLookup.GetString(13162))) = value
-        dataRow(CStr(ResourceStrings.StringLookup.GetString(13180))) = String.Empty
+        dataRow(ResourceStrings.StringLookup.GetString(13162)) = value
+        dataRow(ResourceStrings.StringLookup.GetString(13180)) = String.Empty
 
         ' Every row added here has its index recorded in the excluded list.
         _excludedRowIndexes.Add(dataRow.Index)

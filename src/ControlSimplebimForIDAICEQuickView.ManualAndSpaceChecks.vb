@@ -35,11 +35,11 @@ Partial Class ControlSimplebimForIDAICEQuickView
                            My.Resources.INFO_MANUAL_ONESTOREYHIGH, My.Resources.help_s, Nothing, False, Nothing, Nothing)
 
         AddQuickViewRow(m, My.Resources.REQUIREMENT_MANUAL_MISSINGSPACES,
-                           DirectCast(My.Resources.RESULT_MANUAL_MISSINGSPACES, String),
+                           My.Resources.RESULT_MANUAL_MISSINGSPACES,
                            My.Resources.INFO_MANUAL_MISSINGSPACES, My.Resources.help_s, Nothing, False, Nothing, Nothing)
 
         AddQuickViewRow(m, My.Resources.REQUIREMENT_MANUAL_OBJECTMISSUSE,
-                           DirectCast(My.Resources.RESULT_MANUAL_OBJECTMISSUSE, String),
+                           My.Resources.RESULT_MANUAL_OBJECTMISSUSE,
                            My.Resources.INFO_MANUAL_OBJECTMISSUSE, My.Resources.help_s, Nothing, False, Nothing, Nothing)
 
     End Sub
@@ -84,16 +84,16 @@ Partial Class ControlSimplebimForIDAICEQuickView
         If HasReferenceGeometry AndAlso Not HasNoReferenceGeometry Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY,
                                      My.Resources.RESULT_AUTO_SPACEGEOMETRY_OK,
-                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, DirectCast(My.Resources.ok_s, Bitmap), My.Resources.model_clean_32, True, iLabelledElements, Nothing)
+                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, My.Resources.ok_s, My.Resources.model_clean_32, True, iLabelledElements, Nothing)
         ElseIf HasNoReferenceGeometry Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY,
                                      My.Resources.RESULT_AUTO_SPACEGEOMETRY_ERROR,
-                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, DirectCast(My.Resources.warn_s, Bitmap), My.Resources.model_clean_32, True, iLabelledElements, Nothing)
+                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, My.Resources.warn_s, My.Resources.model_clean_32, True, iLabelledElements, Nothing)
             SetStatus(LoadPhase.Warning)
         Else
-            AddQuickViewRow(m, DirectCast(My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY, String),
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_SPACEGEOMETRY,
                                      My.Resources.RESULT_AUTO_SPACEGEOMETRY_ERROR2,
-                                     DirectCast(My.Resources.INFO_AUTO_SPACEGEOMETRY, String), My.Resources.stop_s, My.Resources.model_clean_32, True, iLabelledElements, Nothing)
+                                     My.Resources.INFO_AUTO_SPACEGEOMETRY, My.Resources.stop_s, My.Resources.model_clean_32, True, iLabelledElements, Nothing)
             SetStatus(LoadPhase.Error)
         End If
 

@@ -22,14 +22,14 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         AddRow(m, My.Resources.OBJECT_TYPE_WALLS)
 
         Dim wallTable As Table = _dataModel.Tables(ResourceStrings.StringLookup.GetString(13866))
-        Dim wallView As TableView = CType(_modelView.InScopeTables(wallTable.Key), TableView)
+        Dim wallView As TableView = _modelView.InScopeTables(wallTable.Key)
 
         wallRows = GetClassifiedRows(wallView)
 
         ' With no classified walls, the remaining checks have nothing to inspect, so the run
         ' stops here.
         If wallRows.Count <= 0 Then
-            AddQuickViewRow(m, CStr(My.Resources.REQUIREMENT_AUTO_WALLSFOUND), My.Resources.RESULT_AUTO_WALLSFOUND_ERROR, CStr(My.Resources.INFO_AUTO_WALLSFOUND), My.Resources.stop_s, CType(My.Resources.model_clean_32, Bitmap), True, wallRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSFOUND, My.Resources.RESULT_AUTO_WALLSFOUND_ERROR, My.Resources.INFO_AUTO_WALLSFOUND, My.Resources.stop_s, My.Resources.model_clean_32, True, wallRows, Nothing)
             SetStatus(LoadPhase.Stopped)
             Exit Sub
         End If
@@ -58,7 +58,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Joins the names after the prefix with the looked-up separator. For example, names A
         ' and B give prefix & label & "A" & separator & "B".
         If constructionNames.Count > 0 Then
-            constructionText = CStr(ResourceStrings.StringLookup.GetString(14246)) & My.Resources.VALUES_FROM_MODEL
+            constructionText = ResourceStrings.StringLookup.GetString(14246) & My.Resources.VALUES_FROM_MODEL
             Dim isFirst As Boolean = True
             For Each constructionName As String In constructionNames
                 If isFirst Then
@@ -79,13 +79,13 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ElseIf differentConstructions Then
             ' Only this branch highlights constructionRows, the walls behind the differing
             ' types, rather than every wall.
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, CStr(My.Resources.RESULT_AUTO_WALLSCONSTYPE_ERROR2) & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, constructionRows, constructionNames)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, My.Resources.RESULT_AUTO_WALLSCONSTYPE_ERROR2 & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, constructionRows, constructionNames)
             SetStatus(LoadPhase.Warning)
         ElseIf singleConstruction Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, My.Resources.RESULT_AUTO_WALLSCONSTYPE_ERROR3 & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, constructionNames)
             SetStatus(LoadPhase.Warning)
         Else
-            AddQuickViewRow(m, CStr(My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE), My.Resources.RESULT_AUTO_WALLSCONSTYPE_OK & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, constructionNames)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLSCONSTYPE, My.Resources.RESULT_AUTO_WALLSCONSTYPE_OK & constructionText, My.Resources.INFO_AUTO_WALLSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, constructionNames)
         End If
 
         ' External walls
@@ -101,9 +101,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Having both external and internal walls is the only passing case. A model with only
         ' one kind, or with neither, gets a warning.
         If externalFound And internalFound Then
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, CStr(My.Resources.RESULT_AUTO_WALLEXTERNAL_OK), My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_OK, My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.ok_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
         ElseIf externalFound Then
-            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_ERROR3, CStr(My.Resources.INFO_AUTO_WALLEXTERNAL), My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_ERROR3, My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
             SetStatus(LoadPhase.Warning)
         ElseIf internalFound Then
             AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLEXTERNAL, My.Resources.RESULT_AUTO_WALLEXTERNAL_ERROR2, My.Resources.INFO_AUTO_WALLEXTERNAL, My.Resources.warn_s, My.Resources.wall_edit_32, True, wallRows, Nothing)
@@ -144,7 +144,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
                         layerRows = Nothing
                         If materialItem.Helper.TryGetReferencedRows(ResourceStrings.StringLookup.GetString(14734), layerRows) Then
                             For Each layerRow As Row In layerRows
-                                If CStr(layerRow.Table.Name).ToUpper() = ResourceStrings.StringLookup.GetString(14794).ToUpper() Then
+                                If layerRow.Table.Name.ToUpper() = ResourceStrings.StringLookup.GetString(14794).ToUpper() Then
                                     Dim referencedRow As Row = Nothing
                                     If layerRow.Helper.TryGetReferencedRow(ResourceStrings.StringLookup.GetString(14838), referencedRow) Then
                                         If referencedRow.Table.Name.ToUpper() = ResourceStrings.StringLookup.GetString(14906).ToUpper() Then
@@ -163,7 +163,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Any composite wall stops the run. The OK row below is added only when none were
         ' found.
         If compositeFound Then
-            AddQuickViewRow(m, CStr(My.Resources.REQUIREMENT_AUTO_WALLCOMPOSITE), My.Resources.RESULT_AUTO_WALLCOMPOSITE_ERROR, My.Resources.INFO_AUTO_WALLCOMPOSITE, My.Resources.stop_s, My.Resources.model_clean_32, True, compositeRows, Nothing)
+            AddQuickViewRow(m, My.Resources.REQUIREMENT_AUTO_WALLCOMPOSITE, My.Resources.RESULT_AUTO_WALLCOMPOSITE_ERROR, My.Resources.INFO_AUTO_WALLCOMPOSITE, My.Resources.stop_s, My.Resources.model_clean_32, True, compositeRows, Nothing)
             SetStatus(LoadPhase.Stopped)
             Exit Sub
         End If
