@@ -28,7 +28,7 @@ Public Class PDFWriter
 
   Private _singleplayer As SingleModelPlayer
 
-  Private _tableType As String
+  Private _reportTitle As String
 
   Private _dictThumbnails As Dictionary(Of UltraDataRow, ControlSimplebimForIDAICEQuickView.RowContext)
 
@@ -45,23 +45,23 @@ Public Class PDFWriter
   ''' The fields are set before Export because the export event handlers read them while the export
   ''' runs.
   ''' </summary>
-  Friend Sub ExportToPdf(ByVal _title As String, img As Bitmap, ByVal _percentExporter As UltraGridDocumentExporter, ByVal _grid As UltraGrid, ByVal sML As SingleModelPlayer, ByVal dictThumbnails As Dictionary(Of UltraDataRow, ControlSimplebimForIDAICEQuickView.RowContext))
+  Friend Sub ExportToPdf(ByVal title As String, statusImage As Bitmap, ByVal exporter As UltraGridDocumentExporter, ByVal grid As UltraGrid, ByVal player As SingleModelPlayer, ByVal dictThumbnails As Dictionary(Of UltraDataRow, ControlSimplebimForIDAICEQuickView.RowContext))
 
-    _ugPDFWriter = _percentExporter
+    _ugPDFWriter = exporter
 
-    _singleplayer = sML
-    _tableType = _title
+    _singleplayer = player
+    _reportTitle = title
     _dictThumbnails = dictThumbnails
     '----------------
-    _tableImage = img
+    _tableImage = statusImage
     '----------------
     _report = New Infragistics.Documents.Reports.Report.Report()
 
     Dim _saveDialog As New SaveFileDialog
     ' esto lo puse para que en la barra aparezca el tipo de archivo a escribir
     _saveDialog.AddExtension = True
-    _saveDialog.Title = My.Resources.tlTitleIDF8
-    _saveDialog.DefaultExt = My.Resources.XmlString
+    _saveDialog.Title = My.Resources.PdfSaveDialogTitle
+    _saveDialog.DefaultExt = My.Resources.PdfExtension
     _saveDialog.Filter = My.Resources.PDFFilesFilter
 
     ' If the dialog is cancelled, nothing is exported and no file is written.
@@ -74,7 +74,7 @@ Public Class PDFWriter
 
         ' ExportStarted and RowExporting fire during this call and write all report content into
         ' the section it returns.
-        Dim section As ISection = _ugPDFWriter.Export(_grid, _report)
+        Dim section As ISection = _ugPDFWriter.Export(grid, _report)
         section.PageSize = PageSizes.A4
         section.PageOrientation = PageOrientation.Portrait
 
@@ -101,7 +101,7 @@ Public Class PDFWriter
     _table = Nothing
     _ugPDFWriter = Nothing
     _singleplayer = Nothing
-    _tableType = Nothing
+    _reportTitle = Nothing
     _dictThumbnails = Nothing
   End Sub
 
@@ -126,9 +126,9 @@ Public Class PDFWriter
     Dim _title As IText = _portada.AddText
     _title.Paddings.All = 10
     _title.Alignment = TextAlignment.Center
-    Dim _fuent2nt As New Font("Segoe UI", 28, FontStyle.Bold)
-    _title.Style = New Text.Style(_fuent2nt, Brushes.SteelBlue)
-    _title.AddContent(My.Resources.InsuranceReport)
+    Dim _titleFont As New Font("Segoe UI", 28, FontStyle.Bold)
+    _title.Style = New Text.Style(_titleFont, Brushes.SteelBlue)
+    _title.AddContent(My.Resources.ReportTitle)
     _title.AddLineBreak()
 
     '-------------------------
@@ -139,7 +139,7 @@ Public Class PDFWriter
     _title.Style = New Text.Style(_font, Brushes.Black)
     Dim _modelName As String = String.Empty
     _modelName = _singleplayer.ActiveModel.Name
-    _title.AddContent(My.Resources.FileExportFiled & _modelName)
+    _title.AddContent(My.Resources.ModelNameLabel & _modelName)
     '-------------------------
     Dim _rule As IRule = _section.AddRule()
     _rule.Pen = New Pen(New Color(System.Drawing.Color.Black))
@@ -169,7 +169,7 @@ Public Class PDFWriter
     _title2.Alignment.Vertical = Alignment.Middle
     _title2.Paddings.All = 10
     _title2.Style = New Text.Style(_font3, Brushes.Black)
-    _title2.AddContent(_tableType)
+    _title2.AddContent(_reportTitle)
 
     Dim _rule2 As IRule = _section.AddRule()
     _rule2.Pen = New Pen(New Color(System.Drawing.Color.Black))
@@ -233,13 +233,13 @@ Public Class PDFWriter
 
       Dim _rowTitle As ITableRow = _table.AddRow
       _rowTitle.Margins.Bottom = 10
-      Dim _ftcProvider As IText
-      _ftcProvider = _rowTitle.AddCell.AddText
+      Dim _headingText As IText
+      _headingText = _rowTitle.AddCell.AddText
 
       Dim _fuente As New Font("Segoe UI", 14, FontStyle.Bold)
-      _ftcProvider.Style = New Text.Style(_fuente, Brushes.Black)
-      _ftcProvider.Alignment.Horizontal = Infragistics.Documents.Reports.Report.Alignment.Left
-      _ftcProvider.Alignment.Vertical = Infragistics.Documents.Reports.Report.Alignment.Middle
+      _headingText.Style = New Text.Style(_fuente, Brushes.Black)
+      _headingText.Alignment.Horizontal = Infragistics.Documents.Reports.Report.Alignment.Left
+      _headingText.Alignment.Vertical = Infragistics.Documents.Reports.Report.Alignment.Middle
 
       If _uGridCellParamName.Text.ToLower().StartsWith("proveedor") Then
         ' This flag stays set for the rows that follow, until the next heading. It depends on the
@@ -249,23 +249,23 @@ Public Class PDFWriter
         _reportMapping = False
       End If
 
-      _ftcProvider.AddContent(_uGridCellParamName.Text)
+      _headingText.AddContent(_uGridCellParamName.Text)
 
     Else
 
       Dim _rowEncabezado As ITableRow = _table.AddRow
       ' Keeps the icon and title row on the same page as the comment row after it.
       _rowEncabezado.KeepWithNext = True
-      Dim _ceCepabezado As ITableCell = _rowEncabezado.AddCell
-      _ceCepabezado.Width = New FixedWidth(20)
-      _ceCepabezado.Height = New FixedHeight(20)
-      _ceCepabezado.Alignment.Horizontal = Infragistics.Documents.Reports.Report.Alignment.Center
-      _ceCepabezado.Alignment.Vertical = Infragistics.Documents.Reports.Report.Alignment.Middle
+      Dim _iconCell As ITableCell = _rowEncabezado.AddCell
+      _iconCell.Width = New FixedWidth(20)
+      _iconCell.Height = New FixedHeight(20)
+      _iconCell.Alignment.Horizontal = Infragistics.Documents.Reports.Report.Alignment.Center
+      _iconCell.Alignment.Vertical = Infragistics.Documents.Reports.Report.Alignment.Middle
 
       Dim _image As New Infragistics.Documents.Reports.Graphics.Image(
         CType(_uGridCellIcono.Value, System.Drawing.Image))
       _image.Preferences.Compressor = ImageCompressors.Flate
-      Dim _iimage As IImage = _ceCepabezado.AddImage(_image)
+      Dim _iimage As IImage = _iconCell.AddImage(_image)
       _iimage.Height = New FixedHeight(16)
       _iimage.Width = New FixedWidth(16)
       _iimage.Paddings.All = 2
@@ -318,11 +318,11 @@ Public Class PDFWriter
           Dim _imageCell As ITableCell = _table.AddRow.AddCell
           _imageCell.Alignment = New ContentAlignment(Infragistics.Documents.Reports.Report.Alignment.Center,
                                                       Infragistics.Documents.Reports.Report.Alignment.Middle)
-          Dim _iiimage As IImage = _imageCell.AddImage(
+          Dim _thumbnailImage As IImage = _imageCell.AddImage(
             New Infragistics.Documents.Reports.Graphics.Image(_dictThumbnails(_dataRow).Thumbnail))
-          _iiimage.Borders.All = New Border(Pens.LightGray)
-          _iiimage.KeepRatio = True
-          _iiimage.Width = New RelativeWidth(50)
+          _thumbnailImage.Borders.All = New Border(Pens.LightGray)
+          _thumbnailImage.KeepRatio = True
+          _thumbnailImage.Width = New RelativeWidth(50)
         End If
       End If
 

@@ -70,9 +70,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property FileExportFiled() As String
+        Friend ReadOnly Property ModelNameLabel() As String
             Get
-                Return ResourceManager.GetString("FileExportFiled", resourceCulture)
+                Return ResourceManager.GetString("ModelNameLabel", resourceCulture)
             End Get
         End Property
 
@@ -232,9 +232,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property InsuranceReport() As String
+        Friend ReadOnly Property ReportTitle() As String
             Get
-                Return ResourceManager.GetString("InsuranceReport", resourceCulture)
+                Return ResourceManager.GetString("ReportTitle", resourceCulture)
             End Get
         End Property
 
@@ -826,9 +826,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property tlTitleIDF8() As String
+        Friend ReadOnly Property PdfSaveDialogTitle() As String
             Get
-                Return ResourceManager.GetString("tlTitleIDF8", resourceCulture)
+                Return ResourceManager.GetString("PdfSaveDialogTitle", resourceCulture)
             End Get
         End Property
 
@@ -868,9 +868,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property XmlString() As String
+        Friend ReadOnly Property PdfExtension() As String
             Get
-                Return ResourceManager.GetString("XmlString", resourceCulture)
+                Return ResourceManager.GetString("PdfExtension", resourceCulture)
             End Get
         End Property
     End Module
