@@ -15,8 +15,8 @@ Partial Public Class ResultReaderIFC2x3
     ' Variables
     Private dModel As Int64
     Private _power As PowerUnit
-    Private FileEncoding As String
-    Private Attic As Dictionary(Of String, Row)
+    Private SchemaPath As String
+    Private _rowsByKey As Dictionary(Of String, Row)
     ' Model
     Private WithEvents _player As SingleModelPlayer
     Private _model As DataModel.Model
@@ -64,14 +64,13 @@ Partial Public Class ResultReaderIFC2x3
         End If
         fileToOpen = ofd.FileName
         ' This path is passed to the engine together with the file name when the model is opened.
-        FileEncoding = My.Application.Info.DirectoryPath & "ESBO"
-        Dim ss As String = System.Text.Encoding.Unicode.GetString(System.Text.Encoding.Convert(System.Text.Encoding.UTF8, System.Text.Encoding.Unicode, System.Text.Encoding.UTF8.GetBytes(FileEncoding)))
+        SchemaPath = My.Application.Info.DirectoryPath & "ESBO"
 
         ' Both names stay pinned until the engine has opened the model.
-        Dim fileHandle, encodingHandle As GCHandle
-        dModel = IfcEngine.sdaiOpenModelBNUnicode(1, TransformStringtoInt64(fileToOpen, fileHandle), TransformStringtoInt64(FileEncoding, encodingHandle))
+        Dim fileHandle, schemaHandle As GCHandle
+        dModel = IfcEngine.sdaiOpenModelBNUnicode(1, TransformStringtoInt64(fileToOpen, fileHandle), TransformStringtoInt64(SchemaPath, schemaHandle))
         fileHandle.Free()
-        encodingHandle.Free()
+        schemaHandle.Free()
         ' A zero handle means the engine could not open the file. Nothing is read, and the view is
         ' not reloaded.
         If dModel = 0 Then Return
@@ -144,7 +143,7 @@ Partial Public Class ResultReaderIFC2x3
                 extent = IfcEngine.sdaiGetEntityExtentBN(dModel, modelTable.Name.ToUpper())
                 memberCount = IfcEngine.sdaiGetMemberCount(extent)
                 If memberCount > 0 Then
-                    ' Attic is rebuilt for every space table, so an instance in the file is only
+                    ' _rowsByKey is rebuilt for every space table, so an instance in the file is only
                     ' matched against rows of the table whose name selected it.
                     FillRowLookup(modelTable)
                     index = 0
@@ -175,10 +174,10 @@ Partial Public Class ResultReaderIFC2x3
         relationCount = IfcEngine.sdaiGetMemberCount(relations)
         While relationIndex < relationCount
             IfcEngine.engiGetAggrElement(relations, relationIndex, 6, relation)
-            If AttributeOfTypeIsNotEmpty(relation, "") Then
+            If IsInstanceOfEntity(relation, "") Then
                 Dim propertySet As Int64 = 0
                 ' The property set is read only when the relation has the expected entity type.
-                If IfcEngine.sdaiGetAttrBN(relation, "", 6, propertySet) <> 0 AndAlso AttributeOfTypeIsNotEmpty(propertySet, "") Then
+                If IfcEngine.sdaiGetAttrBN(relation, "", 6, propertySet) <> 0 AndAlso IsInstanceOfEntity(propertySet, "") Then
                     propertySetName = String.Empty
                     propertySetName = getADBValueAsString(propertySet, "")
                     ' Property sets without a name are skipped, because the set name goes with
@@ -192,7 +191,7 @@ Partial Public Class ResultReaderIFC2x3
                             While propertyIndex < propertyCount
                                 Dim prop As Int64 = 0
                                 IfcEngine.engiGetAggrElement(properties, propertyIndex, 6, prop)
-                                If AttributeOfTypeIsNotEmpty(prop, "") Then
+                                If IsInstanceOfEntity(prop, "") Then
                                     Dim propertyName As String = String.Empty
                                     propertyName = getADBValueAsString(prop, "")
                                     If Not String.IsNullOrEmpty(propertyName) Then
@@ -206,9 +205,9 @@ Partial Public Class ResultReaderIFC2x3
                                             spaceKey = getADBValueAsString(instance, "")
                                             ' The key is read from the space instance again for
                                             ' each property. An empty key, or one with no row in
-                                            ' Attic, drops the value without a warning.
-                                            If Not String.IsNullOrEmpty(spaceKey) AndAlso Attic.ContainsKey(spaceKey) Then
-                                                spaceRow = Attic(spaceKey)
+                                            ' _rowsByKey, drops the value without a warning.
+                                            If Not String.IsNullOrEmpty(spaceKey) AndAlso _rowsByKey.ContainsKey(spaceKey) Then
+                                                spaceRow = _rowsByKey(spaceKey)
                                                 AddResultValue(spaceRow.Table, spaceRow, propertySetName, propertyName, value, typePath, _model)
                                             End If
                                         End If
@@ -224,15 +223,15 @@ Partial Public Class ResultReaderIFC2x3
         End While
     End Sub
 
-    Private Function AttributeOfTypeIsNotEmpty(Instance As Int64, AttributeType As String) As Boolean
+    Private Function IsInstanceOfEntity(Instance As Int64, entityName As String) As Boolean
         Dim instclass As Int64 = 0
         instclass = IfcEngine.engiGetInstanceClassInfo(Instance)
-        ' True only when the instance's entity name equals AttributeType, ignoring case. An
+        ' True only when the instance's entity name equals entityName, ignoring case. An
         ' instance with no class info gives False.
-        If instclass <> 0 AndAlso Marshal.PtrToStringAnsi(New IntPtr(instclass)).ToUpper() = AttributeType.ToUpper() Then
-            AttributeOfTypeIsNotEmpty = True
+        If instclass <> 0 AndAlso Marshal.PtrToStringAnsi(New IntPtr(instclass)).ToUpper() = entityName.ToUpper() Then
+            IsInstanceOfEntity = True
         Else
-            AttributeOfTypeIsNotEmpty = False
+            IsInstanceOfEntity = False
         End If
     End Function
 
@@ -305,9 +304,9 @@ Partial Public Class ResultReaderIFC2x3
                 IfcEngine.sdaiGetADBValue(adbvalue, 9, dValue)
                 Value = dValue
             Case 10
-                Value = GetADBValu_IFC4(adbvalue)
+                Value = GetADBStringValue(adbvalue)
             Case 11
-                Value = GetADBValu_IFC4(adbvalue)
+                Value = GetADBStringValue(adbvalue)
         End Select
         Return Value
     End Function
@@ -323,14 +322,14 @@ Partial Public Class ResultReaderIFC2x3
         End If
     End Function
 
-    Private Function GetADBValu_IFC4(instance As Int64) As String
+    Private Function GetADBStringValue(instance As Int64) As String
         Dim attributevalue As Int64 = 0
         ' A zero value pointer gives String.Empty.
         IfcEngine.sdaiGetADBValue(instance, 11, attributevalue)
         If attributevalue <> 0 Then
-            GetADBValu_IFC4 = ADBValueToString(attributevalue)
+            GetADBStringValue = ADBValueToString(attributevalue)
         Else
-            GetADBValu_IFC4 = String.Empty
+            GetADBStringValue = String.Empty
         End If
     End Function
 
@@ -348,11 +347,11 @@ Partial Public Class ResultReaderIFC2x3
     ''' Maps each row's key to its row for one space table. A Nothing table leaves the lookup empty.
     ''' </summary>
     Private Sub FillRowLookup(spaceTable As DataModel.Table)
-        If Attic IsNot Nothing Then
-            Attic.Clear()
-            Attic = Nothing
+        If _rowsByKey IsNot Nothing Then
+            _rowsByKey.Clear()
+            _rowsByKey = Nothing
         End If
-        Attic = New Dictionary(Of String, Row)
+        _rowsByKey = New Dictionary(Of String, Row)
         If spaceTable Is Nothing Then
             Return
         End If
@@ -362,10 +361,10 @@ Partial Public Class ResultReaderIFC2x3
             If tableRow.Helper.TryGetString("", key) Then
                 ' When two rows share a key, the first row is kept and the later one is only
                 ' reported, so values never reach it.
-                If Attic.ContainsKey(key) Then
+                If _rowsByKey.ContainsKey(key) Then
                     ReportReaderWarning("" & key)
                 Else
-                    Attic.Add(key, tableRow)
+                    _rowsByKey.Add(key, tableRow)
                 End If
             End If
         Next
