@@ -10,7 +10,7 @@ Public Class workspaceResults
     Implements IWorkspaceModule, IWithModuleConfiguration, IWithRibbonTab
 
     Dim _layout As ComplexWorkspaceLayout
-    Dim _disposed As Boolean = False
+    Dim _layoutBuilt As Boolean = False
     Dim _configuration As ModuleConfiguration
 
     Public ReadOnly Property Guid As Guid Implements IWorkspaceModule.Guid
@@ -47,7 +47,7 @@ Public Class workspaceResults
         Get
             ' The layout is built on the first read only; later reads return that same
             ' instance.
-            If _disposed Then Return _layout
+            If _layoutBuilt Then Return _layout
 
             Dim references = New ModuleConfiguration
             Dim canvasLeftSize = String.Empty
@@ -115,11 +115,11 @@ Public Class workspaceResults
             Dim panelResults = New WorkspacePalettePanel(palettesValue, New Guid(""))
             _layout.AreaLeft.Panels.Add(panelResults)
 
-            Dim palletPanels = New WorkspaceLayoutGroup(palettesValue)
+            Dim palettePanels = New WorkspaceLayoutGroup(palettesValue)
             ' The tree and attribute palettes share their group evenly.
-            Dim panelTreePallet = New WorkspacePalettePanel(50, New Guid("8967e219-c7c6-40af-8462-02d1b1a8e78f"))
+            Dim panelTreePalette = New WorkspacePalettePanel(50, New Guid("8967e219-c7c6-40af-8462-02d1b1a8e78f"))
 
-            If GetConfig("", references) Then references.Copy(panelTreePallet.PaletteConfiguration)
+            If GetConfig("", references) Then references.Copy(panelTreePalette.PaletteConfiguration)
 
             Dim panelTreeAttrib = New WorkspacePalettePanel(50, New Guid("9310c940-ad04-4c4d-8d51-e702b20c1591"))
 
@@ -133,10 +133,10 @@ Public Class workspaceResults
                 references.Copy(panelTreeAttrib.PaletteConfiguration)
             End If
 
-            palletPanels.Panels.Add(panelTreePallet)
-            palletPanels.Panels.Add(panelTreeAttrib)
+            palettePanels.Panels.Add(panelTreePalette)
+            palettePanels.Panels.Add(panelTreeAttrib)
 
-            _layout.AreaLeft.Panels.Add(palletPanels)
+            _layout.AreaLeft.Panels.Add(palettePanels)
 
             If HasResultsPalette() Then
                 ' Takes the rest of the area, so with the default 18 this panel gets 82.
@@ -145,7 +145,7 @@ Public Class workspaceResults
                 _layout.AreaLeft.Panels.Add(panelRight)
             End If
 
-            _disposed = True
+            _layoutBuilt = True
             Return _layout
         End Get
     End Property

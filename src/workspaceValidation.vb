@@ -81,7 +81,7 @@ Public Class workspaceValidation
                 ' --> Instanziere ein neues ComplexLayout indem du ein neues Objekt vom Typ ComplexLayout erstellst.
                 m_layout = New ComplexWorkspaceLayout()
 
-                ' --> Erstelle für das Canvas ein neues WorkspacCanvasPanel Objekt
+                ' --> Erstelle für das Canvas ein neues WorkspaceCanvasPanel Objekt
                 Dim canvasPanel As New WorkspaceCanvasPanel(New System.Guid("18bd5056-f8f2-470d-ae99-4bbd5a87d5dd"), "IDAICE-Browser Integrated development environment (IDE) and windows tree")
 
                 ' --> Füge der canvasPanel Collection die  canvasPanel hinzu!
@@ -169,7 +169,7 @@ Public Class workspaceValidation
 #Region "Private Methods"
 
 
-#Region "T.1 Try To Load Configuration"
+#Region "Try To Load Configuration"
 
     ''' <summary>
     ''' Load the Filter and Grid Configuration from the module configuration.
@@ -199,9 +199,9 @@ Public Class workspaceValidation
 
     End Function
 
-#End Region ' "T.1 Try To Load Configuration"
+#End Region ' "Try To Load Configuration"
 
-#Region "A.1 Add to ....."
+#Region "Add to Canvas"
 
     ''' <summary>
     ''' Add String to Canvas.
@@ -218,14 +218,14 @@ Public Class workspaceValidation
         End If
     End Sub
 
-    Private Sub AddToCanvas(ByVal menuItem As String, ByVal msg1 As String)
+    Private Sub AddToCanvas(ByVal menuItem As String, ByVal value As String)
 
         If Not m_layout.CanvasPanels(0).CanvasConfiguration.Contains(menuItem) Then
-            m_layout.CanvasPanels(0).CanvasConfiguration.Add(menuItem, msg1)
+            m_layout.CanvasPanels(0).CanvasConfiguration.Add(menuItem, value)
         End If
     End Sub
 
-#End Region ' A.1 Add "
+#End Region ' "Add to Canvas"
 
     ''' <summary>
     ''' Test whether the module configuration contains the subscriber workspace
