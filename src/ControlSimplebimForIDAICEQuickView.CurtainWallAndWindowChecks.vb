@@ -82,9 +82,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     rowViews = GetClassifiedRows(propertyViewTable)
 
-    Dim losCurtainWallsAreTransparent As Boolean = False
+    Dim curtainWallsAreTransparent As Boolean = False
 
-    Dim losTransparencyEvaluated As Boolean = False
+    Dim transparencyEvaluated As Boolean = False
 
     Dim transparentRowViews As RowViewCollection = New RowViewCollection
 
@@ -97,11 +97,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' Rows with no readable boolean are skipped, so they neither pass nor fail the check.
         If curtainWallRowView.ModelRow.Helper.TryGetBooleanValue(column, booleanIsTransparent) Then
           If booleanIsTransparent.Value Then
-            losCurtainWallsAreTransparent = True
-            losTransparencyEvaluated = True
+            curtainWallsAreTransparent = True
+            transparencyEvaluated = True
             transparentRowViews.Add(curtainWallRowView)
           Else
-            losTransparencyEvaluated = True
+            transparencyEvaluated = True
           End If
         End If
       Next
@@ -109,8 +109,8 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
       ' One transparent row is enough to pass, and only the transparent rows are listed. The first
       ' error appears only when every readable value is False. When no row had a readable value,
       ' the second error appears.
-      If losTransparencyEvaluated Then
-        If losCurtainWallsAreTransparent Then
+      If transparencyEvaluated Then
+        If curtainWallsAreTransparent Then
           Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.RESULT_AUTO_CURTAINWALLSTRANSPARENT_OK, My.Resources.INFO_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.ok_s, My.Resources.model_clean_32, True, transparentRowViews, Nothing)
         Else
           Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.RESULT_AUTO_CURTAINWALLSTRANSPARENT_ERROR, My.Resources.INFO_AUTO_CURTAINWALLSTRANSPARENT, My.Resources.warn_s, My.Resources.window_32, True, rowViews, Nothing)
@@ -133,9 +133,9 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
   ''' </summary>
   Private Sub CheckWindowRequirements(ByVal dataSource As Infragistics.Win.UltraWinDataSource.UltraDataSource)
 
-    Dim losWindowsAreNotStandalone As Boolean = False
+    Dim windowsAreNotStandalone As Boolean = False
 
-    Dim losWindowsAreMisplaced As Boolean = False
+    Dim windowsAreMisplaced As Boolean = False
 
     Dim windowRowViews As RowViewCollection
 
@@ -170,11 +170,11 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
       Exit Sub
     End If
 
-    Dim losConstTypesFound As Boolean = False
+    Dim constTypesFound As Boolean = False
 
-    Dim losConstTypeHasOneValue As Boolean = False
+    Dim constTypeHasOneValue As Boolean = False
 
-    Dim losConstTypeHasErrors As Boolean = False
+    Dim constTypeHasErrors As Boolean = False
 
     Dim consTypeViews As RowViewCollection = New RowViewCollection
 
@@ -182,49 +182,49 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
 
     ' Errors in the values outrank a single value. One value shared by all windows is also a
     ' warning, while several values pass.
-    If Me.CollectValues(viewTable, viewTable.FilteredInColumns.Item(ResourceStrings.StringLookup.GetString(14348)), consTypes, losConstTypeHasErrors, consTypeViews) Then
-      losConstTypesFound = True
+    If Me.CollectValues(viewTable, viewTable.FilteredInColumns.Item(ResourceStrings.StringLookup.GetString(14348)), consTypes, constTypeHasErrors, consTypeViews) Then
+      constTypesFound = True
       If consTypes.Count = 1 Then
-        losConstTypeHasOneValue = True
+        constTypeHasOneValue = True
       End If
     End If
 
-    Dim constType As String
+    Dim constTypesText As String
 
-    constType = String.Empty
+    constTypesText = String.Empty
 
     ' Builds the suffix added to the result text: the prefix, then the values joined by the
     ' separator. For values A, B and C it is the prefix, A, separator, B, separator, C. With no
     ' values the suffix stays empty.
     If consTypes.Count > 0 Then
-      constType = ResourceStrings.StringLookup.GetString(14246) & My.Resources.VALUES_FROM_MODEL
+      constTypesText = ResourceStrings.StringLookup.GetString(14246) & My.Resources.VALUES_FROM_MODEL
 
       Dim isFirst As Boolean = True
 
       For Each consTypeValue As String In consTypes
         If isFirst Then
-          constType &= consTypeValue
+          constTypesText &= consTypeValue
           isFirst = False
         Else
-          constType = constType & ResourceStrings.StringLookup.GetString(14252) & consTypeValue
+          constTypesText = constTypesText & ResourceStrings.StringLookup.GetString(14252) & consTypeValue
         End If
       Next
     End If
 
-    If losConstTypesFound Then
-      If losConstTypeHasErrors Then
+    If constTypesFound Then
+      If constTypeHasErrors Then
         ' Only this branch lists the rows collected with the values. The other outcomes list all
         ' windows.
-        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR2 & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, consTypeViews, consTypes)
+        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR2 & constTypesText, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, consTypeViews, consTypes)
         Call Me.SetStatus(LoadPhase.Warning)
-      ElseIf losConstTypeHasOneValue Then
-        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR3 & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
+      ElseIf constTypeHasOneValue Then
+        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR3 & constTypesText, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
         Call Me.SetStatus(LoadPhase.Warning)
       Else
-        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_OK & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
+        Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_OK & constTypesText, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.ok_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
       End If
     Else
-      Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR & constType, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
+      Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSCONSTYPE, My.Resources.RESULT_AUTO_WINDOWSCONSTYPE_ERROR & constTypesText, My.Resources.INFO_AUTO_WINDOWSCONSTYPE, My.Resources.warn_s, My.Resources.wall_edit_32, True, windowRowViews, consTypes)
       Call Me.SetStatus(LoadPhase.Warning)
     End If
 
@@ -247,7 +247,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
                 ' window is added once for each referenced row that fails this test, so it can
                 ' appear in the list more than once.
                 If Not DirectCast(referencedRow.Table.Identities, ItemIdentityCollection).Contains(ResourceStrings.StringLookup.GetString(14012)) Then
-                  losWindowsAreNotStandalone = True
+                  windowsAreNotStandalone = True
                   standAloneErrorRowViews.Add(windowRowView)
                 End If
               Next
@@ -256,7 +256,7 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         End If
       Next
 
-      If losWindowsAreNotStandalone Then
+      If windowsAreNotStandalone Then
         Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWSTANDALONE, My.Resources.RESULT_AUTO_WINDOWSTANDALONE_ERROR, My.Resources.INFO_AUTO_WINDOWSTANDALONE, My.Resources.warn_s, My.Resources.model_clean_32, True, standAloneErrorRowViews, Nothing)
         Call Me.SetStatus(LoadPhase.Warning)
       Else
@@ -274,12 +274,12 @@ Partial Public Class ControlSimplebimForIDAICEQuickView
         ' AndAlso keeps the value from being read when the lookup fails. Only an explicit False
         ' counts as misplaced, and a missing value counts as placed.
         If windowRowView.ModelRow.Helper.TryGetBooleanValue(placementColumn, booleanIsPlaced) AndAlso Not booleanIsPlaced.Value Then
-          losWindowsAreMisplaced = True
+          windowsAreMisplaced = True
           placementErrorRowViews.Add(windowRowView)
         End If
       Next
 
-      If losWindowsAreMisplaced Then
+      If windowsAreMisplaced Then
         Call Me.AddQuickViewRow(dataSource, My.Resources.REQUIREMENT_AUTO_WINDOWPLACEMENT, My.Resources.RESULT_AUTO_WINDOWPLACEMENT_ERROR, My.Resources.INFO_AUTO_WINDOWPLACEMENT, My.Resources.warn_s, My.Resources.model_clean_32, True, placementErrorRowViews, Nothing)
         Call Me.SetStatus(LoadPhase.Warning)
       Else
