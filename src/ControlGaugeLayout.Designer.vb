@@ -10,7 +10,7 @@ Partial Class ControlGaugeLayout
                 components.Dispose()
             End If
             If disposing AndAlso _controls IsNot Nothing Then
-                _controls.ForEach(Sub(gauge) gauge.DetachFromModel())
+                DetachFromModel()
             End If
         Finally
             MyBase.Dispose(disposing)

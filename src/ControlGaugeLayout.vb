@@ -44,32 +44,35 @@ Public Class ControlGaugeLayout
                 Dim cg2 As ControlGauge = New ControlGauge(_modelPlayer)
                 TLP_Gauges.Controls.Add(cg1, 0, 0)
                 TLP_Gauges.Controls.Add(cg2, 1, 0)
-            Case GaugeLayoutOption.three
-                ' Three columns of equal width in one row.
-                TLP_Gauges.ColumnCount = 3
-                TLP_Gauges.RowCount = 1
-                TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
-                For column As Integer = 0 To 2
-                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100 / 3))
-                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), column, 0)
+            Case GaugeLayoutOption.three, GaugeLayoutOption.twoXtwo, GaugeLayoutOption.threeXthree
+                ' One row of three, two rows of two or three rows of three gauges, every cell the
+                ' same size.
+                Dim columnCount As Integer = If(layout = GaugeLayoutOption.twoXtwo, 2, 3)
+                Dim rowCount As Integer = If(layout = GaugeLayoutOption.three, 1, columnCount)
+                TLP_Gauges.ColumnCount = columnCount
+                TLP_Gauges.RowCount = rowCount
+                For column As Integer = 0 To columnCount - 1
+                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100 / columnCount))
                 Next
-            Case GaugeLayoutOption.twoXtwo, GaugeLayoutOption.threeXthree
-                ' Two rows of two or three rows of three gauges, every cell the same size.
-                Dim gaugesPerSide As Integer = If(layout = GaugeLayoutOption.twoXtwo, 2, 3)
-                TLP_Gauges.ColumnCount = gaugesPerSide
-                TLP_Gauges.RowCount = gaugesPerSide
-                For index As Integer = 0 To gaugesPerSide - 1
-                    TLP_Gauges.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100 / gaugesPerSide))
-                    TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 100 / gaugesPerSide))
+                For row As Integer = 0 To rowCount - 1
+                    TLP_Gauges.RowStyles.Add(New RowStyle(SizeType.Percent, 100 / rowCount))
                 Next
-                For index As Integer = 0 To gaugesPerSide * gaugesPerSide - 1
-                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), index Mod gaugesPerSide, index \ gaugesPerSide)
+                For index As Integer = 0 To columnCount * rowCount - 1
+                    TLP_Gauges.Controls.Add(New ControlGauge(_modelPlayer), index Mod columnCount, index \ columnCount)
                 Next
             Case Else
         End Select
-        ' The gauges are kept so that disposing the layout makes each of them let go of the player.
+        ' The gauges are kept so that DetachFromModel makes each of them let go of the player.
         _controls.AddRange(TLP_Gauges.Controls.OfType(Of ControlGauge)())
         TLP_Gauges.ResumeLayout(False)
         TLP_Gauges.PerformLayout()
+    End Sub
+
+    ''' <summary>
+    ''' Every gauge lets go of the player: when the host closes the palette, and when the layout is
+    ''' disposed.
+    ''' </summary>
+    Friend Sub DetachFromModel()
+        _controls.ForEach(Sub(gauge) gauge.DetachFromModel())
     End Sub
 End Class

@@ -58,9 +58,7 @@ Public Class paletteResults
     ''' Called when the host closes the model or the palette: every gauge lets go of the player.
     ''' </summary>
     Public Sub ClosePalette(palette As Control) Implements IPaletteModule.ClosePalette
-        For Each gauge As ControlGauge In DirectCast(palette, ControlGaugeLayout).TLP_Gauges.Controls.OfType(Of ControlGauge)()
-            gauge.DetachFromModel()
-        Next
+        DirectCast(palette, ControlGaugeLayout).DetachFromModel()
     End Sub
 
 End Class
